@@ -1,0 +1,152 @@
+Imports System.IO
+Imports System.Xml
+Imports System.Xml.Serialization
+Imports System.Security
+Imports System.Security.Cryptography
+Imports System.Text
+
+Namespace Data
+
+    ''' <summary>
+    ''' Handles configuration file management and serialization
+    ''' </summary>
+    Public Class ConfigManager
+
+        ''' <summary>
+        ''' 32 bytes is 256 bits, the AES-256 key length.
+        ''' </summary>
+        Private Const Aes256KeySizeBytes As Integer = 32
+
+        ''' <summary>
+        ''' Saves the application configuration to XML file
+        ''' </summary>
+        ''' <param name="configs">List of configurations to save</param>
+        ''' <param name="currentIndex">Current active configuration index</param>
+        ''' <param name="configPath">Path to configuration file</param>
+        Public Shared Sub SaveConfiguration(configs As List(Of AppConfig),
+                                           currentIndex As Integer,
+                                           configPath As String,
+                                           Optional secret As SecureString = Nothing)
+            Dim settings = New With {
+                .CurrentIndex = currentIndex,
+                .Configurations = configs
+            }
+
+            Using ms As New MemoryStream()
+                Dim serializer As New XmlSerializer(settings.GetType())
+                serializer.Serialize(ms, settings)
+
+                ' ToArray copies the whole buffer whatever the stream position, so no rewind is
+                ' needed after Serialize.
+                Dim content = ms.ToArray()
+
+                ' When secret is Nothing, the lifted comparison yields Nothing, which If treats as
+                ' False, so the XML is written unencrypted.
+                If secret?.Length > 0 Then
+                    Dim encryptedContent = EncryptContent(content, secret)
+                    ' WriteAllBytes replaces any existing file at configPath.
+                    File.WriteAllBytes(configPath, encryptedContent)
+                Else
+                    File.WriteAllBytes(configPath, content)
+                End If
+            End Using
+        End Sub
+
+        ''' <summary>
+        ''' Loads the application configuration from XML file
+        ''' </summary>
+        ''' <param name="configPath">Path to configuration file</param>
+        ''' <returns>Loaded configuration settings or Nothing</returns>
+        Public Shared Function LoadConfiguration(configPath As String,
+                                                Optional secret As SecureString = Nothing) As Object
+            ' A missing file is not an error; callers get Nothing and must handle it.
+            If Not My.Computer.FileSystem.FileExists(configPath) Then
+                Return Nothing
+            End If
+
+            Using ms = EncryptedHelper.LoadFromFileToStream(configPath, secret)
+                ' The root is read as AppConfigDto and returned as Object, so callers cast the
+                ' result.
+                Dim serializer = New XmlSerializer(GetType(AppConfigDto))
+                Dim obj = serializer.Deserialize(ms)
+                Return obj
+            End Using
+        End Function
+
+        ''' <summary>
+        ''' Converts DTO to AppConfig configuration
+        ''' </summary>
+        ''' <param name="dto">AppConfig DTO Object</param>
+        ''' <returns>AppConfig configuration</returns>
+        Public Shared Function ConvertToConfig(dto As AppConfigDto) As AppConfig
+            ' Id is not carried by the DTO, so each load gets a fresh Guid. dto.WgxFileNames must
+            ' not be Nothing, because the List constructor throws on Nothing.
+            Dim cfg = New AppConfig() With {
+                .Id = Guid.NewGuid(),
+                .Name = dto.Name,
+                .ApplicationPath = dto.ApplicationPath,
+                .ApplicationCommandLine = dto.ApplicationCommandLine,
+                .ScriptPath = dto.ScriptPath,
+                .DelaySeconds = dto.DelaySeconds,
+                .IsElcadProject = dto.IsElcadProject,
+                .IsProDProject = dto.IsProDProject,
+                .InitialTimeout = dto.InitialTimeout,
+                .CloseAppTimeout = dto.CloseAppTimeout,
+                .SkipScriptAttach = dto.SkipScriptAttach,
+                .WgxFileNames = New List(Of String)(dto.WgxFileNames),
+                .AutoStartApp = dto.AutoStartApp,
+                .CloseApp = dto.CloseApp,
+                .StartScript = dto.StartScript,
+                .AttachScript = dto.AttachScript,
+                .WifiRequirement = dto.WifiRequirement
+            }
+            ' Replaces the -1 WifiRequirement value with a concrete requirement after
+            ' IsElcadProject is set.
+            cfg.EnsureWifiDefaults()
+            Return cfg
+        End Function
+
+        ''' <summary>
+        ''' Converts AppConfig to DTO configuration
+        ''' </summary>
+        ''' <param name="config">AppConfig configuration</param>
+        ''' <returns>AppConfig DTO object</returns>
+        Public Shared Function ConvertToDto(config As AppConfig) As AppConfigDto
+            ' This changes the passed config itself, not only the DTO.
+            config.EnsureWifiDefaults()
+            Dim dto = New AppConfigDto() With {
+                .Name = config.Name,
+                .ApplicationPath = config.ApplicationPath,
+                .ApplicationCommandLine = config.ApplicationCommandLine,
+                .ScriptPath = config.ScriptPath,
+                .DelaySeconds = config.DelaySeconds,
+                .IsElcadProject = config.IsElcadProject,
+                .IsProDProject = config.IsProDProject,
+                .InitialTimeout = config.InitialTimeout,
+                .CloseAppTimeout = config.CloseAppTimeout,
+                .SkipScriptAttach = config.SkipScriptAttach,
+                .WgxFileNames = New List(Of String)(config.WgxFileNames),
+                .AutoStartApp = config.AutoStartApp,
+                .CloseApp = config.CloseApp,
+                .StartScript = config.StartScript,
+                .AttachScript = config.AttachScript,
+                .WifiRequirement = config.WifiRequirement
+            }
+            Return dto
+        End Function
+
+        Private Shared Function EncryptContent(content As Byte(), secret As SecureString) As Byte()
+
+            ' Treats the serialized bytes as UTF-8 text before handing them on.
+            Return EncryptedHelper.EncryptData(Encoding.UTF8.GetString(content), secret)
+        End Function
+
+        Friend Shared Function DecryptContent(ms As MemoryStream, secret As SecureString) As MemoryStream
+
+            Return EncryptedHelper.DecryptData(ms, secret)
+        End Function
+
+
+    End Class
+
+End Namespace

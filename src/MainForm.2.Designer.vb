@@ -1,0 +1,56 @@
+Partial Class MainForm
+    Inherits Form
+
+    Friend WithEvents BTN_BROWSEPROJECT6 As Button
+    Friend WithEvents BTN_BROWSEPROJECT7 As Button
+    Friend WithEvents BTN_BROWSEPROJECT8 As Button
+    Friend WithEvents BTN_BROWSEPROJECT9 As Button
+    Friend WithEvents BTN_BROWSEPROJECT10 As Button
+    Friend WithEvents LBL_Project1_Version As Label
+    Friend WithEvents LBL_Project2_Version As Label
+    Friend WithEvents LBL_Project3_Version As Label
+    Friend WithEvents LBL_Project4_Version As Label
+    Friend WithEvents LBL_Project5_Version As Label
+    Friend WithEvents LBL_Project6_Version As Label
+    Friend WithEvents LBL_Project7_Version As Label
+    Friend WithEvents LBL_Project8_Version As Label
+    Friend WithEvents LBL_Project9_Version As Label
+    Friend WithEvents LBL_Project10_Version As Label
+    Friend WithEvents BTN_Project1_Info As Button
+    Friend WithEvents BTN_Project2_Info As Button
+    Friend WithEvents BTN_Project3_Info As Button
+    Friend WithEvents BTN_Project4_Info As Button
+    Friend WithEvents BTN_Project5_Info As Button
+    Friend WithEvents BTN_Project6_Info As Button
+    Friend WithEvents BTN_Project7_Info As Button
+    Friend WithEvents BTN_Project8_Info As Button
+    Friend WithEvents BTN_Project9_Info As Button
+    Friend WithEvents BTN_Project10_Info As Button
+    Friend WithEvents BTN_Refresh As Button
+    Friend WithEvents RDB_UseLastOpenedProjects_None As RadioButton
+    Friend WithEvents RDB_UseLastOpenedProjects_MostRecent As RadioButton
+    Friend WithEvents RDB_UseLastOpenedProjects_Selected As RadioButton
+    Friend WithEvents BTN_Start As Button
+    Friend WithEvents CBX_LicenceMGR As CheckBox
+    Friend WithEvents TabPage2 As TabPage
+    Friend WithEvents LBL_SettingsTitle As Label
+    Friend WithEvents LBL_EplanPathLabel As Label
+    Friend WithEvents LBL_EplanVersionLabel As Label
+    Friend WithEvents TXT_EPLANVERSION1 As TextBox
+    Friend WithEvents TXT_EPLANVERSION2 As TextBox
+    Friend WithEvents TXT_EPLANVERSION3 As TextBox
+    Friend WithEvents TXT_EPLANVERSION4 As TextBox
+    Friend WithEvents TXT_EPLANVERSION5 As TextBox
+    Friend WithEvents TXT_EPLANVERSION6 As TextBox
+    Friend WithEvents BTN_BROWSE_EPLAN1 As Button
+    Friend WithEvents BTN_BROWSE_EPLAN2 As Button
+    Friend WithEvents BTN_BROWSE_EPLAN3 As Button
+    Friend WithEvents BTN_BROWSE_EPLAN4 As Button
+    Friend WithEvents BTN_BROWSE_EPLAN5 As Button
+    Friend WithEvents BTN_BROWSE_EPLAN6 As Button
+    Friend WithEvents TXT_EPLANVERSIONNAME1 As TextBox
+    Friend WithEvents TXT_EPLANVERSIONNAME2 As TextBox
+    Friend WithEvents TXT_EPLANVERSIONNAME3 As TextBox
+    Friend WithEvents TXT_EPLANVERSIONNAME4 As TextBox
+    Friend WithEvents TXT_EPLANVERSIONNAME5 As TextBox
+End Class

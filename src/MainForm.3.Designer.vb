@@ -1,0 +1,52 @@
+Partial Class MainForm
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents TXT_EPLANVERSIONNAME6 As TextBox
+    Friend WithEvents BTN_SearchEplanVersions As Button
+    Friend WithEvents LinkLabel1 As LinkLabel
+    Friend WithEvents ToolTip_Main As ToolTip
+    Friend WithEvents TXT_EPLANVERSION10 As TextBox
+    Friend WithEvents BTN_BROWSE_EPLAN10 As Button
+    Friend WithEvents TXT_EPLANVERSIONNAME10 As TextBox
+    Friend WithEvents TXT_EPLANVERSION9 As TextBox
+    Friend WithEvents BTN_BROWSE_EPLAN9 As Button
+    Friend WithEvents TXT_EPLANVERSIONNAME9 As TextBox
+    Friend WithEvents TXT_EPLANVERSION8 As TextBox
+    Friend WithEvents BTN_BROWSE_EPLAN8 As Button
+    Friend WithEvents TXT_EPLANVERSIONNAME8 As TextBox
+    Friend WithEvents TXT_EPLANVERSION7 As TextBox
+    Friend WithEvents BTN_BROWSE_EPLAN7 As Button
+    Friend WithEvents TXT_EPLANVERSIONNAME7 As TextBox
+    Friend WithEvents CBX_VERSION10 As CheckBox
+    Friend WithEvents CBX_VERSION8 As CheckBox
+    Friend WithEvents CBX_VERSION7 As CheckBox
+    Friend WithEvents CBX_VERSION9 As CheckBox
+    Friend WithEvents BTN_StartSelection As Button
+    Friend WithEvents BTN_StartRecent As Button
+    Friend WithEvents Btn_Clear As Button
+    Friend WithEvents CBX_Auto As CheckBox
+    Friend WithEvents CBX_NoLicenseDialog As CheckBox
+    Friend WithEvents CBX_NoUserRightsDialog As CheckBox
+    Friend WithEvents CBX_NoRemoting As CheckBox
+    Friend WithEvents CBX_AttachDebugger As CheckBox
+    Friend WithEvents CBX_RestartOnCrash As CheckBox
+    Friend WithEvents BTN_Browse_ReturnLicense As Button
+    Friend WithEvents TXT_ReturnLicensePath As TextBox
+    Friend WithEvents CBX_ReturnLicense As CheckBox
+    Friend WithEvents BTN_Browse_RequestOfflineLicense As Button
+    Friend WithEvents BTN_Browse_OfflineLicense As Button
+    Friend WithEvents TXT_RequestOfflineLicense_Path As TextBox
+    Friend WithEvents TXT_OfflineLicense_Path As TextBox
+    Friend WithEvents CBX_RequestOfflineLicense As CheckBox
+    Friend WithEvents CBX_OfflineLicense As CheckBox
+    Friend WithEvents TXT_Password As TextBox
+    Friend WithEvents CBX_Password As CheckBox
+    Friend WithEvents CBB_Frame As ComboBox
+    Friend WithEvents CBX_Frame As CheckBox
+    Friend WithEvents Txt_Batchserver As TextBox
+    Friend WithEvents CBX_BatchServer As CheckBox
+    Friend WithEvents CBB_Variant As ComboBox
+    Friend WithEvents CBX_Variant As CheckBox
+    Friend WithEvents CBX_autoRegAddon As CheckBox
+    Friend WithEvents TXT_webService As TextBox
+End Class

@@ -1,0 +1,7 @@
+Partial Public Class MainForm
+    Inherits System.Windows.Forms.Form
+
+    Private Sub AddProjectControls(groupBox As GroupBox)
+    End Sub
+
+End Class
