@@ -113,8 +113,8 @@ Public NotInheritable Class LicenseService
             Return info
         End If
         ' Both states carry the same Free limits. Only the presence of trial.dat decides
-        ' whether Expired or PendingTrial is reported.
-        info.State = If(File.Exists(GetTrialFile()), LicenseState.Expired, LicenseState.PendingTrial)
+        ' whether TrialExpired or Free is reported.
+        info.State = If(File.Exists(GetTrialFile()), LicenseState.TrialExpired, LicenseState.Free)
         info.MaxProjects = FreeMaxProjects
         info.MaxEplanVersions = FreeMaxEplanVersions
         Return info

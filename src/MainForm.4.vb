@@ -32,8 +32,7 @@ Partial Public Class MainForm
         AddHandler btnFolder.Click,
             Sub()
                 Using dialog As New FolderBrowserDialog With {
-                    .Description = "Select a folder to search for EPLAN projects",
-                    .UseDescriptionForTitle = True
+                    .Description = "Select a folder to search for EPLAN projects"
                 }
                     If dialog.ShowDialog(Me) = DialogResult.OK Then
                         FindProjects(New List(Of String) From {dialog.SelectedPath})

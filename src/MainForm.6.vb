@@ -49,7 +49,7 @@ Partial Public Class MainForm
         Try
             ' Every later init step reads _license, so it must be set before anything else, even
             ' when this call fails.
-            _license = LicenseService.GetLicense(allowNetwork:=True)
+            _license = LicenseService.GetLicense(startTrial:=True)
         Catch ex As Exception
             ' A failure here must not kill startup. Fail closed (Blocked).
             _license = New LicenseInfo() With {
@@ -380,7 +380,7 @@ Partial Public Class MainForm
         projectRow.Options.Width = 95
         projectRow.Options.Top = buttonTop
 
-        AddHandler projectRow.Options.Click, Sub(s, e) ShowProjectOptions(projectRow)
+        AddHandler projectRow.Options.Click, Sub(s, e) ConfigureProject(projectRow)
         _themeToolTip.SetToolTip(projectRow.Options, "Set this project's directory scheme, or remove it from the list")
         ' The version is read from Text.Tag, not from the typed text. A typed path whose Tag is
         ' not set leaves the label empty.

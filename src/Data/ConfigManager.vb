@@ -146,6 +146,69 @@ Namespace Data
             Return EncryptedHelper.DecryptData(ms, secret)
         End Function
 
+        ''' <summary>
+        ''' AES-256 for the configuration file. The key is derived from the secret; the random IV,
+        ''' which also salts the key, is stored in front of the encrypted data.
+        ''' </summary>
+        Friend NotInheritable Class EncryptedHelper
+
+            Private Const IvSizeBytes As Integer = 16
+            Private Const KeyIterations As Integer = 100000
+
+            Private Sub New()
+            End Sub
+
+            Public Shared Function EncryptData(text As String, secret As SecureString) As Byte()
+                Using aes As Aes = Aes.Create()
+                    aes.GenerateIV()
+                    aes.Key = DeriveKey(secret, aes.IV)
+                    Using output As New MemoryStream()
+                        output.Write(aes.IV, 0, IvSizeBytes)
+                        Using crypto As New CryptoStream(output, aes.CreateEncryptor(), CryptoStreamMode.Write)
+                            Dim plain = Encoding.UTF8.GetBytes(text)
+                            crypto.Write(plain, 0, plain.Length)
+                        End Using
+                        Return output.ToArray()
+                    End Using
+                End Using
+            End Function
+
+            ''' <summary>A wrong secret throws CryptographicException.</summary>
+            Public Shared Function DecryptData(ms As MemoryStream, secret As SecureString) As MemoryStream
+                Dim iv(IvSizeBytes - 1) As Byte
+                ms.Position = 0
+                If ms.Read(iv, 0, IvSizeBytes) <> IvSizeBytes Then Throw New CryptographicException("The encrypted configuration is too short.")
+                Using aes As Aes = Aes.Create()
+                    aes.IV = iv
+                    aes.Key = DeriveKey(secret, iv)
+                    Dim result As New MemoryStream()
+                    Using crypto As New CryptoStream(ms, aes.CreateDecryptor(), CryptoStreamMode.Read)
+                        crypto.CopyTo(result)
+                    End Using
+                    result.Position = 0
+                    Return result
+                End Using
+            End Function
+
+            ''' <summary>Reads the file as it is when no secret is given, decrypted otherwise.</summary>
+            Public Shared Function LoadFromFileToStream(path As String, secret As SecureString) As MemoryStream
+                Dim content As New MemoryStream(File.ReadAllBytes(path))
+                If secret?.Length > 0 Then Return DecryptContent(content, secret)
+                Return content
+            End Function
+
+            Private Shared Function DeriveKey(secret As SecureString, salt As Byte()) As Byte()
+                Dim buffer = Runtime.InteropServices.Marshal.SecureStringToGlobalAllocUnicode(secret)
+                Try
+                    Using derive As New Rfc2898DeriveBytes(Runtime.InteropServices.Marshal.PtrToStringUni(buffer), salt, KeyIterations)
+                        Return derive.GetBytes(Aes256KeySizeBytes)
+                    End Using
+                Finally
+                    Runtime.InteropServices.Marshal.ZeroFreeGlobalAllocUnicode(buffer)
+                End Try
+            End Function
+
+        End Class
 
     End Class
 

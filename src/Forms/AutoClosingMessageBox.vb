@@ -247,6 +247,24 @@ Partial Public Class AutoClosingMessageBox
         End If
     End Sub
 
+    ''' <summary>
+    ''' Looks for the launched program (the executable on the first line of startupCommand)
+    ''' running with a main window. The first time it is found the window closes, unless the
+    ''' user asked to wait for the timer.
+    ''' </summary>
+    Private Sub EplanCheckTimer_Tick(sender As Object, e As EventArgs)
+        If eplanWindowDetected OrElse String.IsNullOrEmpty(startupCommand) Then Return
+        Dim executable As String = startupCommand.Split(New String() {Environment.NewLine}, StringSplitOptions.None)(0)
+        For Each running As Process In Process.GetProcessesByName(IO.Path.GetFileNameWithoutExtension(executable))
+            If running.MainWindowHandle <> IntPtr.Zero Then eplanWindowDetected = True
+            running.Dispose()
+        Next
+        If Not eplanWindowDetected OrElse chkOverrideAutoClose.Checked Then Return
+        closeTimer.Stop()
+        eplanCheckTimer.Stop()
+        Me.Close()
+    End Sub
+
     Public Shared Sub ShowAutoClosingMessageBox(message As String, durationSeconds As Integer, Optional completeStartupCommand As String = "")
         Dim autoClosingBox As New AutoClosingMessageBox(message, durationSeconds, completeStartupCommand)
         ' The timers are started here, not in the constructor, and before ShowDialog, because

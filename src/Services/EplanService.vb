@@ -755,7 +755,7 @@ Public Class EplanService
     Private Function ExtractLanguageCode(fullLanguageString As String) As String
 
         If String.IsNullOrEmpty(fullLanguageString) Then Return ""
-        Dim parts As String() = fullLanguageString.Trim().Split(" "c, StringSplitOptions.RemoveEmptyEntries)
+        Dim parts As String() = fullLanguageString.Trim().Split(New Char() {" "c}, StringSplitOptions.RemoveEmptyEntries)
         Return If(parts.Length > 1, parts(parts.Length - 1), parts(0))
 
     End Function
@@ -969,7 +969,7 @@ Public Class EplanService
                     ' empty.
                     If dashboardShortcutsFolder.Length = 0 Then Return String.Empty
 
-                    shortcutPath = Dashboard.DashboardShortcutDialog.Open(form, dashboardShortcutsFolder, suggestedName)
+                    shortcutPath = DashboardShortcutDialog.Open(form, dashboardShortcutsFolder, suggestedName)
                     If shortcutPath.Length = 0 Then Return String.Empty
 
                     ' The dialog can return an existing file, so overwriting still needs
