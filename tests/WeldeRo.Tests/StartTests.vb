@@ -1,0 +1,19 @@
+Public Class StartTests
+
+    <Fact>
+    Public Sub MainWindowStartsThemedWithTheTrialLimits()
+        RunSta(Sub()
+                   Using form = OpenMainForm()
+                       Assert.StartsWith("Startup Suite", form.Text)
+                       Assert.Equal(5, form.ProjectRows.Count)
+                       Assert.Equal(5, form.EplanRows.Where(Function(row) row.VersionText.Enabled).Count())
+                       Assert.NotNull(FindByText(Of Button)(form, "Check for updates..."))
+                       Dim licenseLine = FindByText(Of Label)(form, LicenseService.GetLicense(False).Describe())
+                       Assert.NotNull(licenseLine)
+                       Assert.StartsWith("Trial", licenseLine.Text)
+                       Assert.Equal(ZenvinorUiTheme.WindowBackColor, form.BackColor)
+                   End Using
+               End Sub)
+    End Sub
+
+End Class

@@ -1,0 +1,132 @@
+Imports System.Threading
+Imports System.Runtime.ExceptionServices
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' Runs the program's forms as the program does, on an STA thread with a message loop, answers
+''' the modal windows they open, and gives each test a fresh machine for the program: no licence
+''' folder, no trial marker, no settings.
+''' </summary>
+Friend Module Ui
+
+    ''' <summary>The program's ApplicationData (settings, scripts, Dashboard.ini) for this test run.</summary>
+    Friend ReadOnly AppData As String = Path.Combine(Path.GetTempPath(), "weldero-tests-" & Guid.NewGuid().ToString("N"))
+
+    ''' <summary>Fresh machine state; runs the body on an STA thread and rethrows its failure.</summary>
+    Friend Sub RunSta(body As Action)
+        ResetMachine()
+        Dim failure As ExceptionDispatchInfo = Nothing
+        Dim worker As New Thread(Sub()
+                                     Try
+                                         body()
+                                     Catch ex As Exception
+                                         failure = ExceptionDispatchInfo.Capture(ex)
+                                     End Try
+                                 End Sub)
+        worker.SetApartmentState(ApartmentState.STA)
+        worker.Start()
+        worker.Join()
+        If failure IsNot Nothing Then failure.Throw()
+    End Sub
+
+    Friend Sub ResetMachine()
+        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", AppData)
+        If Directory.Exists(AppData) Then Directory.Delete(AppData, True)
+        Directory.CreateDirectory(AppData)
+        Dim licenseFolder = LicenseService.GetLicenseFolder()
+        If Directory.Exists(licenseFolder) Then Directory.Delete(licenseFolder, True)
+        Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\ZenviNor", False)
+        WeldeRo.My.MySettings.Default.Reset()
+    End Sub
+
+    ''' <summary>The main window, created, loaded and shown as the program starts it.</summary>
+    Friend Function OpenMainForm() As MainForm
+        Dim form As New MainForm()
+        form.Show()
+        Pump()
+        Return form
+    End Function
+
+    ''' <summary>Lets the message loop run for a while.</summary>
+    Friend Sub Pump(Optional milliseconds As Integer = 200)
+        Dim until = DateTime.UtcNow.AddMilliseconds(milliseconds)
+        Do
+            Application.DoEvents()
+            Thread.Sleep(10)
+        Loop While DateTime.UtcNow < until
+    End Sub
+
+    Friend Function Find(Of T As Control)(root As Control, name As String) As T
+        Return DirectCast(root.Controls.Find(name, True).Single(), T)
+    End Function
+
+    ''' <summary>The first control below root of type T whose text is the given one.</summary>
+    Friend Function FindByText(Of T As Control)(root As Control, text As String) As T
+        For Each child As Control In root.Controls
+            If TypeOf child Is T AndAlso child.Text = text Then Return DirectCast(child, T)
+            Dim inner = FindByText(Of T)(child, text)
+            If inner IsNot Nothing Then Return inner
+        Next
+        Return Nothing
+    End Function
+
+    ''' <summary>
+    ''' Answers every window that opens while it runs: the answer gets the window and may work
+    ''' in it; the result it returns (None to leave the window open) closes it. Seen lists each
+    ''' window's caption and texts.
+    ''' </summary>
+    Friend Class DialogWatcher
+        Implements IDisposable
+
+        Public ReadOnly Seen As New List(Of String)
+        Private ReadOnly _known As New HashSet(Of Form)
+        Private ReadOnly _timer As New System.Windows.Forms.Timer With {.Interval = 100}
+        Private ReadOnly _answer As Func(Of Form, DialogResult)
+
+        Public Sub New(answer As Func(Of Form, DialogResult))
+            _answer = answer
+            _known.UnionWith(Application.OpenForms.Cast(Of Form)())
+            AddHandler _timer.Tick, AddressOf Tick
+            _timer.Start()
+        End Sub
+
+        Private Sub Tick(sender As Object, e As EventArgs)
+            For Each form In Application.OpenForms.Cast(Of Form)().ToList()
+                If _known.Contains(form) OrElse Not form.Visible Then Continue For
+                _known.Add(form)
+                Seen.Add(Describe(form))
+                Dim result = _answer(form)
+                If result <> DialogResult.None Then form.DialogResult = result
+            Next
+        End Sub
+
+        Public ReadOnly Property AllText As String
+            Get
+                Return String.Join(Environment.NewLine, Seen)
+            End Get
+        End Property
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            _timer.Dispose()
+        End Sub
+    End Class
+
+    ''' <summary>Caption, message (Mono's message box keeps it in a field) and every control text.</summary>
+    Friend Function Describe(form As Form) As String
+        Dim parts As New List(Of String) From {form.Text}
+        For Each field In form.GetType().GetFields(Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+            If field.FieldType Is GetType(String) Then parts.Add(CStr(field.GetValue(form)))
+        Next
+        AddTexts(form, parts)
+        Return String.Join(" | ", parts.Where(Function(part) Not String.IsNullOrEmpty(part)))
+    End Function
+
+    Private Sub AddTexts(root As Control, parts As List(Of String))
+        For Each child As Control In root.Controls
+            parts.Add(child.Text)
+            AddTexts(child, parts)
+        Next
+    End Sub
+
+End Module
