@@ -366,7 +366,7 @@ Partial Public Class MainForm
     .Width = 1000,
     .Anchor = AnchorStyles.Top Or AnchorStyles.Left Or AnchorStyles.Right
 }
-        projectRow.VersionLabel = New Label() With {.Left = 1155, .Top = buttonTop + 4, .ForeColor = Color.Gray, .AutoSize = True}
+        projectRow.VersionLabel = New Label() With {.Name = "LBL_Project" & displayIndex.ToString & "_Version", .Left = 1155, .Top = buttonTop + 4, .ForeColor = Color.Gray, .AutoSize = True}
         projectRow.Info = New Button() With {.Text = "?", .Width = 30, .Left = 1220, .Top = buttonTop}
         ' Check Box to select this project for start-up
         projectRow.Check = New CheckBox() With {

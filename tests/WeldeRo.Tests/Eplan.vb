@@ -1,0 +1,45 @@
+Imports System.Threading
+
+''' <summary>Installs the EPLAN stand-in for a test and reads what its starts recorded.</summary>
+Friend Module Eplan
+
+    ''' <summary>Copies the stand-in as exeName into a fresh "Program Files"-like folder; returns its path.</summary>
+    Friend Function Install(exeName As String) As String
+        Dim folder = Path.Combine(AppData, "EPLAN " & Guid.NewGuid().ToString("N").Substring(0, 6), "Bin")
+        Directory.CreateDirectory(folder)
+        Dim target = Path.Combine(folder, exeName)
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "EPLAN.exe"), target)
+        Return target
+    End Function
+
+    ''' <summary>Puts the executable into version slot 1 of the main window and ticks it.</summary>
+    Friend Sub SelectVersion(form As MainForm, exePath As String)
+        Find(Of TextBox)(form, "TXT_EPLANVERSION1").Text = exePath
+        form.CBX_VERSION1.Checked = True
+    End Sub
+
+    ''' <summary>Waits (pumping the message loop) for the stand-in's record of its starts.</summary>
+    Friend Function WaitForStarts(exePath As String) As List(Of String)
+        Dim log = Path.Combine(Path.GetDirectoryName(exePath), "starts.log")
+        Dim until = DateTime.UtcNow.AddSeconds(20)
+        While Not File.Exists(log) AndAlso DateTime.UtcNow < until
+            Pump(100)
+        End While
+        Pump(300)
+        Return If(File.Exists(log), File.ReadAllLines(log).ToList(), New List(Of String)())
+    End Function
+
+    ''' <summary>An EPLAN project file with its Projectinfo.xml carrying the version.</summary>
+    Friend Function CreateProject(name As String, Optional version As String = "2025.0.3") As String
+        Dim folder = Path.Combine(AppData, "Projects")
+        Directory.CreateDirectory(Path.Combine(folder, Path.GetFileNameWithoutExtension(name) & ".edb"))
+        Dim projectPath = Path.Combine(folder, name)
+        File.WriteAllText(projectPath, String.Empty)
+        If version IsNot Nothing Then
+            File.WriteAllText(Path.Combine(folder, Path.GetFileNameWithoutExtension(name) & ".edb", "Projectinfo.xml"),
+                "<?xml version=""1.0""?><EplanPxfRoot><Property id=""10043"">" & version & "</Property></EplanPxfRoot>")
+        End If
+        Return projectPath
+    End Function
+
+End Module
