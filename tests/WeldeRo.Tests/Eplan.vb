@@ -25,7 +25,7 @@ Friend Module Eplan
         While Not File.Exists(log) AndAlso DateTime.UtcNow < until
             Pump(100)
         End While
-        Pump(300)
+        CloseStatusWindow()
         Return If(File.Exists(log), File.ReadAllLines(log).ToList(), New List(Of String)())
     End Function
 
@@ -41,5 +41,23 @@ Friend Module Eplan
         End If
         Return projectPath
     End Function
+
+    ''' <summary>
+    ''' Waits for the auto-closing status window that follows a start and closes it on its own
+    ''' thread (under Mono its modal loop would keep the main window disabled for 30 s).
+    ''' </summary>
+    Friend Sub CloseStatusWindow()
+        Dim until = DateTime.UtcNow.AddSeconds(10)
+        Do
+            Pump(100)
+            Dim status = Application.OpenForms.OfType(Of Forms.AutoClosingMessageBox)().FirstOrDefault()
+            If status IsNot Nothing Then
+                status.Invoke(New Action(AddressOf status.Close))
+                Pump(200)
+                Return
+            End If
+        Loop While DateTime.UtcNow < until
+        Throw New TimeoutException("No status window after the start.")
+    End Sub
 
 End Module

@@ -19,6 +19,8 @@ Friend Module Ui
         Dim failure As ExceptionDispatchInfo = Nothing
         Dim worker As New Thread(Sub()
                                      Try
+                                         ' A failure in an event handler fails the test instead of opening Mono's error window.
+                                         Application.SetUnhandledExceptionMode(UnhandledExceptionMode.ThrowException, True)
                                          body()
                                      Catch ex As Exception
                                          failure = ExceptionDispatchInfo.Capture(ex)
@@ -96,8 +98,12 @@ Friend Module Ui
                 If _known.Contains(form) OrElse Not form.Visible Then Continue For
                 _known.Add(form)
                 Seen.Add(Describe(form))
-                Dim result = _answer(form)
-                If result <> DialogResult.None Then form.DialogResult = result
+                ' Answered from the window's own message loop, so an answer may open further
+                ' windows, which this timer then answers in turn.
+                form.BeginInvoke(New Action(Sub()
+                                                Dim result = _answer(form)
+                                                If result <> DialogResult.None Then form.DialogResult = result
+                                            End Sub))
             Next
         End Sub
 
@@ -111,6 +117,16 @@ Friend Module Ui
             _timer.Dispose()
         End Sub
     End Class
+
+    ''' <summary>Every control of type T below root, parents before their children.</summary>
+    Friend Function All(Of T As Control)(root As Control) As List(Of T)
+        Dim found As New List(Of T)
+        For Each child As Control In root.Controls
+            If TypeOf child Is T Then found.Add(DirectCast(child, T))
+            found.AddRange(All(Of T)(child))
+        Next
+        Return found
+    End Function
 
     ''' <summary>Caption, message (Mono's message box keeps it in a field) and every control text.</summary>
     Friend Function Describe(form As Form) As String
