@@ -28,14 +28,15 @@ Friend Module Ui
                                  End Sub)
         worker.SetApartmentState(ApartmentState.STA)
         worker.Start()
-        worker.Join()
+        If Not worker.Join(TimeSpan.FromSeconds(90)) Then Throw New TimeoutException("The test's window is still open (an unanswered dialog?).")
         If failure IsNot Nothing Then failure.Throw()
     End Sub
 
     Friend Sub ResetMachine()
         Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", AppData)
+        Environment.SetEnvironmentVariable("XDG_DESKTOP_DIR", Path.Combine(AppData, "Desktop"))
         If Directory.Exists(AppData) Then Directory.Delete(AppData, True)
-        Directory.CreateDirectory(AppData)
+        Directory.CreateDirectory(Path.Combine(AppData, "Desktop"))
         Dim licenseFolder = LicenseService.GetLicenseFolder()
         If Directory.Exists(licenseFolder) Then Directory.Delete(licenseFolder, True)
         Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\ZenviNor", False)
@@ -126,6 +127,13 @@ Friend Module Ui
             found.AddRange(All(Of T)(child))
         Next
         Return found
+    End Function
+
+    ''' <summary>Answers Mono's open or save file dialog with the given file.</summary>
+    Friend Function ChooseFile(dialog As Form, fileName As String) As DialogResult
+        All(Of ComboBox)(dialog)(1).Text = fileName
+        All(Of Button)(dialog).First(Function(button) button.Text = "Save" OrElse button.Text = "Open").PerformClick()
+        Return DialogResult.None
     End Function
 
     ''' <summary>Caption, message (Mono's message box keeps it in a field) and every control text.</summary>
