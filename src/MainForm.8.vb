@@ -542,10 +542,9 @@ Partial Public Class MainForm
 #Region "Obsolete/Empty Handlers"
 
     ''' <summary>
-    ''' Bound to the search button through Handles. It blanks all ten path boxes and all ten name
-    ''' boxes, then repaints at once.
+    ''' "Clear all": blanks all ten path boxes and all ten name boxes, then repaints at once.
     ''' </summary>
-    Private Sub BTN_SearchEplanVersions_Click_1(sender As Object, e As EventArgs) Handles BTN_SearchEplanVersions.Click
+    Private Sub BTN_SearchEplanVersions_Click_1(sender As Object, e As EventArgs) Handles Btn_Clear.Click
         ' Clear all slots and names
         TXT_EPLANVERSION1.Text = ""
         TXT_EPLANVERSION2.Text = ""

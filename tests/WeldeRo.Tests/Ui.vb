@@ -129,6 +129,11 @@ Friend Module Ui
         Return found
     End Function
 
+    ''' <summary>A key press as the form's KeyDown handlers see it.</summary>
+    Friend Sub PressKey(form As Form, keyData As Keys)
+        GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(form, {New KeyEventArgs(keyData)})
+    End Sub
+
     ''' <summary>Answers Mono's open or save file dialog with the given file.</summary>
     Friend Function ChooseFile(dialog As Form, fileName As String) As DialogResult
         All(Of ComboBox)(dialog)(1).Text = fileName
