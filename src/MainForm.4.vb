@@ -163,6 +163,7 @@ Partial Public Class MainForm
         Using dialog As New ProjectOptionsDialog(row.Text.Text, row.PathsScheme)
             If dialog.ShowDialog(Me) <> DialogResult.OK Then Return
             If dialog.RemoveProject Then
+                row.Text.Tag = Nothing
                 row.Text.Clear()
                 row.Check.Checked = False
                 row.Check.Text = String.Empty

@@ -96,15 +96,18 @@ Friend Module Ui
 
         Private Sub Tick(sender As Object, e As EventArgs)
             For Each form In Application.OpenForms.Cast(Of Form)().ToList()
-                If _known.Contains(form) OrElse Not form.Visible Then Continue For
+                If _known.Contains(form) OrElse Not form.Visible OrElse form.InvokeRequired Then Continue For
                 _known.Add(form)
                 Seen.Add(Describe(form))
-                ' Answered from the window's own message loop, so an answer may open further
-                ' windows, which this timer then answers in turn.
-                form.BeginInvoke(New Action(Sub()
-                                                Dim result = _answer(form)
-                                                If result <> DialogResult.None Then form.DialogResult = result
-                                            End Sub))
+                ' Answered from a one-shot timer, so this one stays free to answer the windows that
+                ' an answer opens in turn (Mono never re-enters a busy timer).
+                Dim once As New System.Windows.Forms.Timer With {.Interval = 1}
+                AddHandler once.Tick, Sub()
+                                          once.Dispose()
+                                          Dim result = _answer(form)
+                                          If result <> DialogResult.None Then form.DialogResult = result
+                                      End Sub
+                once.Start()
             Next
         End Sub
 
@@ -130,7 +133,7 @@ Friend Module Ui
     End Function
 
     ''' <summary>A key press as the form's KeyDown handlers see it.</summary>
-    Friend Sub PressKey(form As Form, keyData As Keys)
+    Friend Sub PressKey(form As Control, keyData As Keys)
         GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(form, {New KeyEventArgs(keyData)})
     End Sub
 
@@ -138,6 +141,23 @@ Friend Module Ui
     Friend Function ChooseFile(dialog As Form, fileName As String) As DialogResult
         All(Of ComboBox)(dialog)(1).Text = fileName
         All(Of Button)(dialog).First(Function(button) button.Text = "Save" OrElse button.Text = "Open").PerformClick()
+        Return DialogResult.None
+    End Function
+
+    ''' <summary>Answers Mono's folder browser with the given folder.</summary>
+    Friend Function ChooseFolder(dialog As Form, folder As String) As DialogResult
+        Dim tree = All(Of TreeView)(dialog).Single()
+        Dim browser = DirectCast(tree.GetType().GetField("parentDialog", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(tree), FolderBrowserDialog)
+        browser.SelectedPath = folder
+        Return DialogResult.OK
+    End Function
+
+    ''' <summary>
+    ''' Clicks from the button's own message loop: a window the click opens is then answered too
+    ''' (Mono answers no window that opens inside an answer).
+    ''' </summary>
+    Friend Function ClickLater(button As Button) As DialogResult
+        button.BeginInvoke(New Action(AddressOf button.PerformClick))
         Return DialogResult.None
     End Function
 
