@@ -146,6 +146,8 @@ Friend Module Ui
 
     ''' <summary>Answers Mono's folder browser with the given folder.</summary>
     Friend Function ChooseFolder(dialog As Form, folder As String) As DialogResult
+        ' The tree selects its start folder while it fills; the choice is made after that.
+        Pump(300)
         Dim tree = All(Of TreeView)(dialog).Single()
         Dim browser = DirectCast(tree.GetType().GetField("parentDialog", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(tree), FolderBrowserDialog)
         browser.SelectedPath = folder
