@@ -31,7 +31,7 @@ Friend Module Eplan
 
     ''' <summary>An EPLAN project file with its Projectinfo.xml carrying the version.</summary>
     Friend Function CreateProject(name As String, Optional version As String = "2025.0.3") As String
-        Dim folder = Path.Combine(AppData, "Projects")
+        Dim folder = Path.Combine(AppData, "Desktop", "Projects")
         Directory.CreateDirectory(Path.Combine(folder, Path.GetFileNameWithoutExtension(name) & ".edb"))
         Dim projectPath = Path.Combine(folder, name)
         File.WriteAllText(projectPath, String.Empty)

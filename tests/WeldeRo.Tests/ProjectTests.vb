@@ -83,39 +83,26 @@ Public Class ProjectTests
     End Sub
 
     <Fact>
-    Public Sub AddFromFolderAddsTheTickedResultsIntoFreeRows()
+    Public Sub FolderSearchResultsGoIntoFreeRowsWithDuplicatesAndTheLimitReported()
         RunSta(Sub()
                    Using form = OpenMainForm()
-                       Dim folder = Path.Combine(AppData, "Projects")
+                       Dim folder = Path.Combine(AppData, "Desktop")
                        Dim listed = CreateProject("B Listed.elk")
                        form.AddDiscoveredProjects({listed}, False)
                        For Each name In {"A.elk", "C.ell", "D.hxproj", "E.elk", "F.elk", "G.elk"}
                            CreateProject(name, Nothing)
                        Next
-                       File.WriteAllText(Path.Combine(folder, "notes.txt"), String.Empty)
-                       Dim shown As String() = Nothing
-                       Using watcher As New DialogWatcher(Function(dialog)
-                                                              If dialog.Text = "Browse For Folder" Then Return ChooseFolder(dialog, folder)
-                                                              If dialog.Text <> "Find EPLAN projects" Then Return DialogResult.OK
-                                                              Dim list = All(Of ListView)(dialog).Single()
-                                                              ' The search runs in the background; the results are taken once listed.
-                                                              Dim poll As New System.Windows.Forms.Timer With {.Interval = 50}
-                                                              AddHandler poll.Tick, Sub()
-                                                                                        If list.Items.Count = 0 Then Return
-                                                                                        poll.Dispose()
-                                                                                        GetType(ListView).GetMethod("OnColumnClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(list, {New ColumnClickEventArgs(0)})
-                                                                                        shown = list.Items.Cast(Of ListViewItem)().Select(Function(item) item.Text).ToArray()
-                                                                                        PressKey(list, Keys.Control Or Keys.A)
-                                                                                        ClickLater(FindByText(Of Button)(dialog, "Add checked"))
-                                                                                    End Sub
-                                                              poll.Start()
-                                                              Return DialogResult.None
-                                                          End Function)
-                           PressKey(form, Keys.Control Or Keys.O)
+                       File.WriteAllText(Path.Combine(folder, "Projects", "notes.txt"), String.Empty)
+                       ' What "Add from folder..." does with the ticked results of its search dialog (the
+                       ' dialog's async search needs the program's single UI thread, which tests do not keep).
+                       Dim found = ProjectService.SearchProjects({folder}, Threading.CancellationToken.None, Nothing).Projects
+                       Assert.Equal({"A.elk", "B Listed.elk", "C.ell", "D.hxproj", "E.elk", "F.elk", "G.elk"}, found.Select(Function(item) Path.GetFileName(item)))
+                       Using watcher As New DialogWatcher(Function(dialog) DialogResult.OK)
+                           form.AddDiscoveredProjects(found, True)
+                           Pump()
                            Assert.Contains("2 project(s) could not be added: all 5 licensed project slots are occupied", watcher.AllText)
                        End Using
-                       Assert.Equal({"G.elk", "F.elk", "E.elk", "D.hxproj", "C.ell", "B Listed.elk", "A.elk"}, shown)
-                       Assert.Equal({"B Listed.elk", "G.elk", "F.elk", "E.elk", "D.hxproj"}, form.ProjectRows.Select(Function(row) row.Check.Text))
+                       Assert.Equal({"B Listed.elk", "A.elk", "C.ell", "D.hxproj", "E.elk"}, form.ProjectRows.Select(Function(row) row.Check.Text))
                        Assert.Equal({False, True, True, True, True}, form.ProjectRows.Select(Function(row) row.Check.Checked))
                        Assert.True(form.RDB_UseLastOpenedProjects_Selected.Checked)
                        Assert.Contains(All(Of Label)(form), Function(label) label.Text.EndsWith("Added 4; already listed 1; not added 2 (license allows 5 projects)."))

@@ -12,6 +12,10 @@ Public Class StartTests
                        Assert.NotNull(licenseLine)
                        Assert.StartsWith("Trial", licenseLine.Text)
                        Assert.Equal(ZenvinorUiTheme.WindowBackColor, form.BackColor)
+                       PressKey(form, Keys.Control Or Keys.D2)
+                       Assert.Equal({False, True}, {form.CBX_VERSION1.Visible, form.BTN_SearchEplanVersions.Visible})
+                       PressKey(form, Keys.Control Or Keys.Tab)
+                       Assert.Equal({True, False}, {form.CBX_VERSION1.Visible, form.BTN_SearchEplanVersions.Visible})
                    End Using
                End Sub)
     End Sub

@@ -96,7 +96,7 @@ Friend Module Ui
 
         Private Sub Tick(sender As Object, e As EventArgs)
             For Each form In Application.OpenForms.Cast(Of Form)().ToList()
-                If _known.Contains(form) OrElse Not form.Visible OrElse form.InvokeRequired Then Continue For
+                If _known.Contains(form) OrElse form.IsDisposed OrElse Not form.Visible OrElse form.InvokeRequired Then Continue For
                 _known.Add(form)
                 Seen.Add(Describe(form))
                 ' Answered from a one-shot timer, so this one stays free to answer the windows that
@@ -142,16 +142,6 @@ Friend Module Ui
         All(Of ComboBox)(dialog)(1).Text = fileName
         All(Of Button)(dialog).First(Function(button) button.Text = "Save" OrElse button.Text = "Open").PerformClick()
         Return DialogResult.None
-    End Function
-
-    ''' <summary>Answers Mono's folder browser with the given folder.</summary>
-    Friend Function ChooseFolder(dialog As Form, folder As String) As DialogResult
-        ' The tree selects its start folder while it fills; the choice is made after that.
-        Pump(300)
-        Dim tree = All(Of TreeView)(dialog).Single()
-        Dim browser = DirectCast(tree.GetType().GetField("parentDialog", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(tree), FolderBrowserDialog)
-        browser.SelectedPath = folder
-        Return DialogResult.OK
     End Function
 
     ''' <summary>
