@@ -198,13 +198,13 @@ Namespace Data
             End Function
 
             Private Shared Function DeriveKey(secret As SecureString, salt As Byte()) As Byte()
-                Dim buffer = Runtime.InteropServices.Marshal.SecureStringToGlobalAllocUnicode(secret)
+                Dim buffer = Marshal.SecureStringToGlobalAllocUnicode(secret)
                 Try
-                    Using derive As New Rfc2898DeriveBytes(Runtime.InteropServices.Marshal.PtrToStringUni(buffer), salt, KeyIterations)
+                    Using derive As New Rfc2898DeriveBytes(Marshal.PtrToStringUni(buffer), salt, KeyIterations)
                         Return derive.GetBytes(Aes256KeySizeBytes)
                     End Using
                 Finally
-                    Runtime.InteropServices.Marshal.ZeroFreeGlobalAllocUnicode(buffer)
+                    Marshal.ZeroFreeGlobalAllocUnicode(buffer)
                 End Try
             End Function
 
