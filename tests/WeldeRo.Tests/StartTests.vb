@@ -8,6 +8,8 @@ Public Class StartTests
                        Assert.Equal(5, form.ProjectRows.Count)
                        Assert.Equal(5, form.EplanRows.Where(Function(row) row.VersionText.Enabled).Count())
                        Assert.NotNull(FindByText(Of Button)(form, "Check for updates..."))
+                       ' The trial's 5 rows are all there is: no rows can be added past the limit.
+                       Assert.False(FindByText(Of Button)(form, "Add project rows...").Enabled)
                        Dim licenseLine = FindByText(Of Label)(form, LicenseService.GetLicense(False).Describe())
                        Assert.NotNull(licenseLine)
                        Assert.StartsWith("Trial", licenseLine.Text)

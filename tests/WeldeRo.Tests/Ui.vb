@@ -26,6 +26,8 @@ Friend Module Ui
                                          failure = ExceptionDispatchInfo.Capture(ex)
                                      End Try
                                  End Sub)
+        ' A window left open by a failed test must not keep the test run from ending.
+        worker.IsBackground = True
         worker.SetApartmentState(ApartmentState.STA)
         worker.Start()
         If Not worker.Join(TimeSpan.FromSeconds(90)) Then Throw New TimeoutException("The test's window is still open (an unanswered dialog?).")
