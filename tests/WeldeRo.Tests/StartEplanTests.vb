@@ -82,7 +82,7 @@ Public Class StartEplanTests
     End Sub
 
     ''' <summary>Clicks the button and returns the message the refusal showed; nothing may start.</summary>
-    Private Shared Function Refusal(form As MainForm, button As Button, exe As String) As String
+    Private Shared Function Refusal(button As Button, exe As String) As String
         Using watcher As New DialogWatcher(Function(dialog) DialogResult.OK)
             button.PerformClick()
             Pump(300)
@@ -104,46 +104,46 @@ Public Class StartEplanTests
                        ' No version ticked and none derivable from the ticked projects.
                        Find(Of TextBox)(form, "TXT_EPLANVERSION1").Text = exe
                        form.AddDiscoveredProjects({platformProject, otherProject}, True)
-                       Assert.Contains("different EPLAN versions", Refusal(form, form.BTN_Start, exe))
+                       Assert.Contains("different EPLAN versions", Refusal(form.BTN_Start, exe))
                        form.RDB_UseLastOpenedProjects_MostRecent.Checked = True
-                       Assert.Contains("Select a licensed EPLAN version", Refusal(form, form.BTN_Start, exe))
+                       Assert.Contains("Select a licensed EPLAN version", Refusal(form.BTN_Start, exe))
 
                        ' Missing executable, wrong executable name.
                        form.CBX_VERSION1.Checked = True
                        Find(Of TextBox)(form, "TXT_EPLANVERSION1").Text = exe & ".missing"
-                       Assert.Contains("does not exist", Refusal(form, form.BTN_Start, exe))
+                       Assert.Contains("does not exist", Refusal(form.BTN_Start, exe))
                        Dim notepad = Path.Combine(Path.GetDirectoryName(exe), "notepad.exe")
                        File.WriteAllText(notepad, String.Empty)
                        Find(Of TextBox)(form, "TXT_EPLANVERSION1").Text = notepad
-                       Assert.Contains("not notepad.exe", Refusal(form, form.BTN_Start, exe))
+                       Assert.Contains("not notepad.exe", Refusal(form.BTN_Start, exe))
                        Find(Of TextBox)(form, "TXT_EPLANVERSION1").Text = exe
 
                        ' No ticked project in Selected mode; Recent refused for proD.
                        For Each row In form.ProjectRows
                            row.Check.Checked = False
                        Next
-                       Assert.Contains("Select at least one project", Refusal(form, form.BTN_StartSelection, exe))
+                       Assert.Contains("Select at least one project", Refusal(form.BTN_StartSelection, exe))
 
                        ' Different directory schemes, quotes in a scheme.
                        form.ProjectRows(0).Check.Checked = True
                        form.ProjectRows(1).Check.Checked = True
                        form.ProjectRows(0).PathsScheme = "Scheme A"
-                       Assert.Contains("different directory schemes", Refusal(form, form.BTN_StartSelection, exe))
+                       Assert.Contains("different directory schemes", Refusal(form.BTN_StartSelection, exe))
                        form.ProjectRows(1).Check.Checked = False
                        form.ProjectRows(0).PathsScheme = "Scheme ""A"""
-                       Assert.Contains("quotes or control characters", Refusal(form, form.BTN_StartSelection, exe))
+                       Assert.Contains("quotes or control characters", Refusal(form.BTN_StartSelection, exe))
                        form.ProjectRows(0).PathsScheme = String.Empty
 
                        ' Platform and proD projects mixed, two proD projects, Recent with proD.
                        form.AddDiscoveredProjects({proDProject, secondProD}, True)
-                       Assert.Contains("launched separately", Refusal(form, form.BTN_StartSelection, exe))
+                       Assert.Contains("launched separately", Refusal(form.BTN_StartSelection, exe))
                        Dim studio = Path.Combine(Path.GetDirectoryName(exe), "HStudio.exe")
                        File.Copy(exe, studio)
                        Find(Of TextBox)(form, "TXT_EPLANVERSION1").Text = studio
                        form.ProjectRows(0).Check.Checked = False
                        form.ProjectRows(1).Check.Checked = False
-                       Assert.Contains("one project at a time", Refusal(form, form.BTN_StartSelection, studio))
-                       Assert.Contains("Start recent uses EPLAN Platform's project history", Refusal(form, form.BTN_StartRecent, studio))
+                       Assert.Contains("one project at a time", Refusal(form.BTN_StartSelection, studio))
+                       Assert.Contains("Start recent uses EPLAN Platform's project history", Refusal(form.BTN_StartRecent, studio))
                    End Using
                End Sub)
     End Sub
