@@ -146,6 +146,7 @@ Partial Class About
         Me.MaximizeBox = False
         Me.MinimizeBox = False
         Me.Name = "About"
+        Me.ShowInTaskbar = False
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
         Me.Text = "About"
         CType(Me.PIC_ZenviNor, System.ComponentModel.ISupportInitialize).EndInit()

@@ -121,7 +121,6 @@ Public Class About
     Private Sub ApplyZenvinorTheme()
         BackColor = ZenvinorUiTheme.WindowBackColor
         ForeColor = ZenvinorUiTheme.TextColor
-        ShowInTaskbar = False
 
         ' Applied first so the font and color settings below override the tree-wide theme.
         ZenvinorUiTheme.ApplyToControlTree(Me, btnOK)

@@ -17,6 +17,14 @@ Public Class LicenseTests
         File.WriteAllText(Path.Combine(Folder, name), text)
     End Sub
 
+    ''' <summary>How many of Mono's native windows lead to the control.</summary>
+    Private Shared Function NativeWindowsOf(control As Control) As Integer
+        Dim hwndType = GetType(Form).Assembly.GetType("System.Windows.Forms.Hwnd")
+        Dim windows = DirectCast(hwndType.GetField("windows", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).GetValue(Nothing), Collections.Hashtable)
+        ' Each window is listed under its outer and its client handle.
+        Return windows.Values.Cast(Of Object)().Distinct().Count(Function(hwnd) Control.FromHandle(CType(hwndType.GetProperty("Handle").GetValue(hwnd), IntPtr)) Is control)
+    End Function
+
     <Fact>
     Public Sub TrialMarkersDecideBetweenTrialAndFreeMode()
         RunSta(Sub()
@@ -139,15 +147,21 @@ Public Class LicenseTests
         RunSta(Sub()
                    Using form = OpenMainForm()
                        Dim about As About = Nothing
+                       Dim aboutWindows = 0
                        ' Each step starts when the window that the step before opened is answered.
                        Dim steps As New Queue(Of String)({"Copy", "Unregister", "Activate License", "OK"})
                        Using watcher As New DialogWatcher(Function(dialog)
-                                                              If TypeOf dialog Is About Then about = DirectCast(dialog, About)
+                                                              If TypeOf dialog Is About Then
+                                                                  about = DirectCast(dialog, About)
+                                                                  aboutWindows = NativeWindowsOf(about)
+                                                              End If
                                                               ClickLater(FindByText(Of Button)(about, steps.Dequeue()))
                                                               If dialog Is about Then Return DialogResult.None
                                                               Return If(dialog.Text = "License" AndAlso FindByText(Of Button)(dialog, "Close") IsNot Nothing, DialogResult.Cancel, DialogResult.OK)
                                                           End Function)
                            FindByText(Of Button)(form, "About...").PerformClick()
+                           ' A window property set after the window exists makes Mono leave a second one behind.
+                           Assert.Equal(1, aboutWindows)
                            Assert.StartsWith("Startup Suite v1.0.0", about.Label1.Text)
                            Assert.StartsWith("ZenviNor ©", about.Label2.Text)
                            Assert.Contains("Current Machine ID:" & Environment.NewLine & LicenseService.GetMachineId(), about.txtLicense.Text)
