@@ -136,19 +136,6 @@ Partial Public Class MainForm
         End Try
 
         Try
-            ' Set the default value for RDB_UseLastOpenedProjects_MostRecent if it exists
-            Dim rdbUseLastOpened = CType(Me.Controls.Find("RDB_UseLastOpenedProjects_MostRecent", True).FirstOrDefault(), RadioButton)
-            If rdbUseLastOpened IsNot Nothing Then
-                ' This runs after LoadUseLastOpenedProjectsPreference, so it replaces whatever
-                ' that call set on this radio button.
-                rdbUseLastOpened.Checked = True
-            End If
-        Catch ex As Exception
-            ' Show an error message
-            MessageBox.Show($"Error initializing form: {ex.Message}")
-        End Try
-
-        Try
             ' Set Electric P8 as default when selecting variant
             Dim electricVariantDropdown As ComboBox = CType(Me.Controls.Find("CBB_Variant", True).FirstOrDefault(), ComboBox)
             If electricVariantDropdown IsNot Nothing Then

@@ -109,11 +109,12 @@ Partial Public Class MainForm
     End Sub
 
     ''' <summary>
-    ''' Runs on every close. The XML settings are written first, then the project preference
-    ''' goes to My.Settings.
+    ''' Runs on every close. The XML settings are written first, then the chosen company and the
+    ''' project preference go to My.Settings.
     ''' </summary>
     Private Sub MainForm_Closing(sender As Object, e As CancelEventArgs) Handles Me.Closing
         ConfigurationService.SaveAllSettingsToXml(Me)
+        My.Settings.SelectedCompany = CBB_Company.Text
         SaveUseLastOpenedProjectsPreference()
     End Sub
 

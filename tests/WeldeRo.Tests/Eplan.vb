@@ -42,6 +42,17 @@ Friend Module Eplan
         Return projectPath
     End Function
 
+    ''' <summary>EPLAN's Cfg folder holding the given empty files; returns its path.</summary>
+    Friend Function CreateCfgFolder(ParamArray fileNames As String()) As String
+        ' Under Mono the whole Windows path is one folder name in the working directory.
+        Dim cfg = Path.Combine(Environment.CurrentDirectory, "C:\Users\Public\EPLAN\Settings\2026\Electric P8\2026.0.3\x64\Cfg\")
+        Directory.CreateDirectory(cfg)
+        For Each name In fileNames
+            File.WriteAllText(Path.Combine(cfg, name), String.Empty)
+        Next
+        Return cfg
+    End Function
+
     ''' <summary>
     ''' Waits for the auto-closing status window that follows a start and closes it on its own
     ''' thread (under Mono its modal loop would keep the main window disabled for 30 s).

@@ -138,6 +138,30 @@ Public Class ProjectTests
     End Sub
 
     <Fact>
+    Public Sub ProjectsModeAndCompanyAreSelectedAgainAtTheNextStart()
+        Dim cfg = CreateCfgFolder("COMPANY.BASIC.XLK", "COMPANY.BASIC.Plant.XLK")
+        Try
+            RunSta(Sub()
+                       Dim company As String
+                       Using form = OpenMainForm()
+                           form.RDB_UseLastOpenedProjects_Selected.Checked = True
+                           form.CBX_Company.Checked = True
+                           ' Not the first entry, which a start without a saved company selects.
+                           company = CStr(form.CBB_Company.Items(1))
+                           form.CBB_Company.SelectedItem = company
+                           form.Close()
+                       End Using
+                       Using form = OpenMainForm()
+                           Assert.True(form.RDB_UseLastOpenedProjects_Selected.Checked)
+                           Assert.Equal(company, form.CBB_Company.SelectedItem)
+                       End Using
+                   End Sub)
+        Finally
+            Directory.Delete(cfg, True)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub AnInvalidStoredProjectsModeFallsBackToMostRecentAndIsRewritten()
         RunSta(Sub()
                    WeldeRo.My.MySettings.Default.UseLastOpenedProjects = 7

@@ -136,13 +136,8 @@ Public Class VersionsTests
 
     <Fact>
     Public Sub ConfigurationListsComeFromEplansCfgFolder()
-        ' Under Mono the whole Windows path is one folder name in the working directory.
-        Dim cfg = Path.Combine(Environment.CurrentDirectory, "C:\Users\Public\EPLAN\Settings\2026\Electric P8\2026.0.3\x64\Cfg\")
+        Dim cfg = CreateCfgFolder("COMPANY.BASIC.XLK", "COMPANY.BASIC.Plant.XLK", "COMPANY.BASIC.Acme.XLK", "STATION.BASIC.Line1.XLK", "USER.BASIC.XLK", "USER.BASIC.jdoe.XLK", "OTHER.BASIC.X.XLK")
         Try
-            Directory.CreateDirectory(cfg)
-            For Each name In {"COMPANY.BASIC.XLK", "COMPANY.BASIC.Plant.XLK", "COMPANY.BASIC.Acme.XLK", "STATION.BASIC.Line1.XLK", "USER.BASIC.XLK", "USER.BASIC.jdoe.XLK", "OTHER.BASIC.X.XLK"}
-                File.WriteAllText(Path.Combine(cfg, name), String.Empty)
-            Next
             RunSta(Sub()
                        WeldeRo.My.MySettings.Default.SelectedCompany = "Plant"
                        Using form = OpenMainForm()
