@@ -189,18 +189,22 @@ Public Class ProjectTests
     <Fact>
     Public Sub SearchSkipsLinksAndStopsWhenCancelled()
         Dim root = Path.Combine(Path.GetTempPath(), "weldero-search-" & Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(Path.Combine(root, "Sub"))
-        File.WriteAllText(Path.Combine(root, "Sub", "Plant.ELK"), String.Empty)
-        File.WriteAllText(Path.Combine(root, "Plant.elp"), String.Empty)
-        Process.Start("ln", "-s """ & Path.Combine(root, "Sub") & """ """ & Path.Combine(root, "Link") & """").WaitForExit()
-        Dim result = ProjectService.SearchProjects({root, root}, CancellationToken.None, Nothing)
-        Assert.Equal({Path.Combine(root, "Sub", "Plant.ELK")}, result.Projects)
-        Assert.Equal(1, result.SkippedCount)
-        Assert.Contains("SKIP reparse/offline: " & Path.Combine(root, "Link"), File.ReadAllText(result.LogFile))
-        Using cancelled As New CancellationTokenSource()
-            cancelled.Cancel()
-            Assert.Throws(Of OperationCanceledException)(Function() ProjectService.SearchProjects({root}, cancelled.Token, Nothing))
-        End Using
+        Try
+            Directory.CreateDirectory(Path.Combine(root, "Sub"))
+            File.WriteAllText(Path.Combine(root, "Sub", "Plant.ELK"), String.Empty)
+            File.WriteAllText(Path.Combine(root, "Plant.elp"), String.Empty)
+            Process.Start("ln", "-s """ & Path.Combine(root, "Sub") & """ """ & Path.Combine(root, "Link") & """").WaitForExit()
+            Dim result = ProjectService.SearchProjects({root, root}, CancellationToken.None, Nothing)
+            Assert.Equal({Path.Combine(root, "Sub", "Plant.ELK")}, result.Projects)
+            Assert.Equal(1, result.SkippedCount)
+            Assert.Contains("SKIP reparse/offline: " & Path.Combine(root, "Link"), File.ReadAllText(result.LogFile))
+            Using cancelled As New CancellationTokenSource()
+                cancelled.Cancel()
+                Assert.Throws(Of OperationCanceledException)(Function() ProjectService.SearchProjects({root}, cancelled.Token, Nothing))
+            End Using
+        Finally
+            Directory.Delete(root, True)
+        End Try
     End Sub
 
 End Class

@@ -30,8 +30,13 @@ Friend Module Ui
         worker.IsBackground = True
         worker.SetApartmentState(ApartmentState.STA)
         worker.Start()
-        If Not worker.Join(TimeSpan.FromSeconds(90)) Then Throw New TimeoutException("The test's window is still open (an unanswered dialog?).")
-        If failure IsNot Nothing Then failure.Throw()
+        Try
+            If Not worker.Join(TimeSpan.FromSeconds(90)) Then Throw New TimeoutException("The test's window is still open (an unanswered dialog?).")
+            If failure IsNot Nothing Then failure.Throw()
+        Finally
+            ' The test's projects and installs must not stay behind for a later search of this machine.
+            If Directory.Exists(AppData) Then Directory.Delete(AppData, True)
+        End Try
     End Sub
 
     Friend Sub ResetMachine()
