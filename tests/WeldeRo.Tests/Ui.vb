@@ -42,6 +42,8 @@ Friend Module Ui
     Friend Sub ResetMachine()
         Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", AppData)
         Environment.SetEnvironmentVariable("XDG_DESKTOP_DIR", Path.Combine(AppData, "Desktop"))
+        ' My.Settings keeps its user.config there; a Reset under Mono reads that file back.
+        Environment.SetEnvironmentVariable("XDG_DATA_HOME", AppData)
         If Directory.Exists(AppData) Then Directory.Delete(AppData, True)
         Directory.CreateDirectory(Path.Combine(AppData, "Desktop"))
         Dim licenseFolder = LicenseService.GetLicenseFolder()
