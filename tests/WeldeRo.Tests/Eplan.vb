@@ -55,16 +55,29 @@ Friend Module Eplan
 
     ''' <summary>
     ''' Waits for the auto-closing status window that follows a start and closes it on its own
-    ''' thread (under Mono its modal loop would keep the main window disabled for 30 s).
+    ''' thread (under Mono its modal loop would keep the main window disabled for 30 s). The test's
+    ''' loop runs while the status window opens (Mono sends it the focus change), then waits, with
+    ''' its loop still, for the status window's thread to end: the two never work on windows at once.
     ''' </summary>
     Friend Sub CloseStatusWindow()
         Dim until = DateTime.UtcNow.AddSeconds(10)
         Do
             Pump(100)
-            Dim status = Application.OpenForms.OfType(Of Forms.AutoClosingMessageBox)().FirstOrDefault()
-            If status IsNot Nothing Then
-                status.Invoke(New Action(AddressOf status.Close))
-                Pump(200)
+            Dim status As Forms.AutoClosingMessageBox
+            SyncLock Application.OpenForms
+                status = Application.OpenForms.OfType(Of Forms.AutoClosingMessageBox)().FirstOrDefault()
+            End SyncLock
+            If status IsNot Nothing AndAlso status.IsHandleCreated Then
+                ' Its message loop runs this once the window is shown.
+                Dim statusThread As Thread = Nothing
+                Dim shown = status.BeginInvoke(New Action(Sub() statusThread = Thread.CurrentThread))
+                While Not shown.IsCompleted AndAlso DateTime.UtcNow < until
+                    Pump(50)
+                End While
+                If statusThread Is Nothing Then Exit Do
+                status.BeginInvoke(New Action(AddressOf status.Close))
+                If Not statusThread.Join(TimeSpan.FromSeconds(10)) Then Throw New TimeoutException("The status window did not close.")
+                Pump()
                 Return
             End If
         Loop While DateTime.UtcNow < until

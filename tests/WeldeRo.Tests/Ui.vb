@@ -13,25 +13,53 @@ Friend Module Ui
     ''' <summary>The program's ApplicationData (settings, scripts, Dashboard.ini) for this test run.</summary>
     Friend ReadOnly AppData As String = Path.Combine(Path.GetTempPath(), "weldero-tests-" & Guid.NewGuid().ToString("N"))
 
-    ''' <summary>Fresh machine state; runs the body on an STA thread and rethrows its failure.</summary>
+    ''' <summary>
+    ''' The test run's one UI thread: an STA thread with a message loop, as the program has one, on
+    ''' which every test body runs. A thread per test would leave Mono a message queue, windows and
+    ''' timers on each dead thread.
+    ''' </summary>
+    Private _uiLoop As Control
+
+    Private Function UiLoop() As Control
+        If _uiLoop Is Nothing Then
+            Dim ready As New ManualResetEventSlim()
+            Dim worker As New Thread(Sub()
+                                         ' A failure in an event handler fails the test instead of opening Mono's error window.
+                                         Application.SetUnhandledExceptionMode(UnhandledExceptionMode.ThrowException, True)
+                                         _uiLoop = New Control()
+                                         _uiLoop.CreateControl()
+                                         ready.Set()
+                                         Application.Run()
+                                     End Sub)
+            ' A window left open by a failed test must not keep the test run from ending.
+            worker.IsBackground = True
+            worker.SetApartmentState(ApartmentState.STA)
+            worker.Start()
+            ready.Wait()
+        End If
+        Return _uiLoop
+    End Function
+
+    ''' <summary>Fresh machine state; runs the body on the UI thread and rethrows its failure.</summary>
     Friend Sub RunSta(body As Action)
         ResetMachine()
         Dim failure As ExceptionDispatchInfo = Nothing
-        Dim worker As New Thread(Sub()
-                                     Try
-                                         ' A failure in an event handler fails the test instead of opening Mono's error window.
-                                         Application.SetUnhandledExceptionMode(UnhandledExceptionMode.ThrowException, True)
-                                         body()
-                                     Catch ex As Exception
-                                         failure = ExceptionDispatchInfo.Capture(ex)
-                                     End Try
-                                 End Sub)
-        ' A window left open by a failed test must not keep the test run from ending.
-        worker.IsBackground = True
-        worker.SetApartmentState(ApartmentState.STA)
-        worker.Start()
+        Dim finished As New ManualResetEventSlim()
+        UiLoop().BeginInvoke(New Action(Sub()
+                                            Try
+                                                body()
+                                            Catch ex As Exception
+                                                failure = ExceptionDispatchInfo.Capture(ex)
+                                            Finally
+                                                finished.Set()
+                                            End Try
+                                        End Sub))
         Try
-            If Not worker.Join(TimeSpan.FromSeconds(90)) Then Throw New TimeoutException("The test's window is still open (an unanswered dialog?).")
+            If Not finished.Wait(TimeSpan.FromSeconds(90)) Then
+                ' The stuck thread is left behind; the next test gets a UI thread of its own.
+                _uiLoop = Nothing
+                Throw New TimeoutException("The test's window is still open (an unanswered dialog?).")
+            End If
             If failure IsNot Nothing Then failure.Throw()
         Finally
             ' The test's projects and installs must not stay behind for a later search of this machine.
@@ -104,7 +132,12 @@ Friend Module Ui
         End Sub
 
         Private Sub Tick(sender As Object, e As EventArgs)
-            For Each form In Application.OpenForms.Cast(Of Form)().ToList()
+            Dim forms As List(Of Form)
+            ' The status window's thread adds and removes its form meanwhile; Mono locks the collection for that.
+            SyncLock Application.OpenForms
+                forms = Application.OpenForms.Cast(Of Form)().ToList()
+            End SyncLock
+            For Each form In forms
                 If _known.Contains(form) OrElse form.IsDisposed OrElse Not form.Visible OrElse form.InvokeRequired Then Continue For
                 _known.Add(form)
                 Seen.Add(Describe(form))
