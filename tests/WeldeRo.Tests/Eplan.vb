@@ -18,14 +18,14 @@ Friend Module Eplan
         form.CBX_VERSION1.Checked = True
     End Sub
 
-    ''' <summary>Waits (pumping the message loop) for the stand-in's record of its starts.</summary>
+    ''' <summary>Closes the status window that follows the start, then waits (running the loop) for the stand-in's record of its starts.</summary>
     Friend Function WaitForStarts(exePath As String) As List(Of String)
+        CloseStatusWindow()
         Dim log = Path.Combine(Path.GetDirectoryName(exePath), "starts.log")
         Dim until = DateTime.UtcNow.AddSeconds(20)
         While Not File.Exists(log) AndAlso DateTime.UtcNow < until
             Pump(100)
         End While
-        CloseStatusWindow()
         Return If(File.Exists(log), File.ReadAllLines(log).ToList(), New List(Of String)())
     End Function
 
@@ -54,32 +54,29 @@ Friend Module Eplan
     End Function
 
     ''' <summary>
-    ''' Waits for the auto-closing status window that follows a start and closes it on its own
-    ''' thread (under Mono its modal loop would keep the main window disabled for 30 s). The test's
-    ''' loop runs while the status window opens (Mono sends it the focus change), then waits, with
-    ''' its loop still, for the status window's thread to end: the two never work on windows at once.
+    ''' Closes the auto-closing status window that follows a start on its own thread (under Mono
+    ''' its modal loop would keep the main window disabled for 30 s) and waits for that thread to
+    ''' end. Meanwhile the test's thread runs no loop: Mono draws text through one Pango font map,
+    ''' which two threads must not use at once.
     ''' </summary>
     Friend Sub CloseStatusWindow()
         Dim until = DateTime.UtcNow.AddSeconds(10)
         Do
-            Pump(100)
             Dim status As Forms.AutoClosingMessageBox
             SyncLock Application.OpenForms
                 status = Application.OpenForms.OfType(Of Forms.AutoClosingMessageBox)().FirstOrDefault()
             End SyncLock
             If status IsNot Nothing AndAlso status.IsHandleCreated Then
-                ' Its message loop runs this once the window is shown.
+                ' The status window's own loop runs this once the window is shown.
                 Dim statusThread As Thread = Nothing
                 Dim shown = status.BeginInvoke(New Action(Sub() statusThread = Thread.CurrentThread))
-                While Not shown.IsCompleted AndAlso DateTime.UtcNow < until
-                    Pump(50)
-                End While
-                If statusThread Is Nothing Then Exit Do
+                If Not shown.AsyncWaitHandle.WaitOne(TimeSpan.FromSeconds(10)) Then Throw New TimeoutException("The status window's loop did not run.")
                 status.BeginInvoke(New Action(AddressOf status.Close))
                 If Not statusThread.Join(TimeSpan.FromSeconds(10)) Then Throw New TimeoutException("The status window did not close.")
                 Pump()
                 Return
             End If
+            Thread.Sleep(50)
         Loop While DateTime.UtcNow < until
         Throw New TimeoutException("No status window after the start.")
     End Sub

@@ -19,26 +19,49 @@ Friend Module Ui
     ''' timers on each dead thread.
     ''' </summary>
     Private _uiLoop As Control
+    Private _uiThread As Thread
 
     Private Function UiLoop() As Control
         If _uiLoop Is Nothing Then
+            If _uiThread Is Nothing Then AddHandler AppDomain.CurrentDomain.DomainUnload, AddressOf EndUiLoop
             Dim ready As New ManualResetEventSlim()
-            Dim worker As New Thread(Sub()
-                                         ' A failure in an event handler fails the test instead of opening Mono's error window.
-                                         Application.SetUnhandledExceptionMode(UnhandledExceptionMode.ThrowException, True)
-                                         _uiLoop = New Control()
-                                         _uiLoop.CreateControl()
-                                         ready.Set()
-                                         Application.Run()
-                                     End Sub)
+            Dim startFailure As ExceptionDispatchInfo = Nothing
+            _uiThread = New Thread(Sub()
+                                       Try
+                                           ' A failure in an event handler fails the test instead of opening Mono's error window.
+                                           Application.SetUnhandledExceptionMode(UnhandledExceptionMode.ThrowException, True)
+                                           ' Mono opens its display before System.Drawing first does (a first control's
+                                           ' font): in that order Mono at times, under load often, cannot open it.
+                                           Application.DoEvents()
+                                           _uiLoop = New Control()
+                                           _uiLoop.CreateControl()
+                                       Catch ex As Exception
+                                           _uiLoop = Nothing
+                                           startFailure = ExceptionDispatchInfo.Capture(ex)
+                                       Finally
+                                           ready.Set()
+                                       End Try
+                                       If startFailure Is Nothing Then Application.Run()
+                                   End Sub)
             ' A window left open by a failed test must not keep the test run from ending.
-            worker.IsBackground = True
-            worker.SetApartmentState(ApartmentState.STA)
-            worker.Start()
+            _uiThread.IsBackground = True
+            _uiThread.SetApartmentState(ApartmentState.STA)
+            _uiThread.Start()
             ready.Wait()
+            If startFailure IsNot Nothing Then startFailure.Throw()
         End If
         Return _uiLoop
     End Function
+
+    ''' <summary>
+    ''' Ends the UI thread, closing its windows, before the test run's domain unloads: no window or
+    ''' timer of it may still work while Mono finalizes their fonts and graphics.
+    ''' </summary>
+    Private Sub EndUiLoop(sender As Object, e As EventArgs)
+        If _uiLoop Is Nothing Then Return
+        _uiLoop.BeginInvoke(New Action(AddressOf Application.ExitThread))
+        _uiThread.Join(TimeSpan.FromSeconds(10))
+    End Sub
 
     ''' <summary>Fresh machine state; runs the body on the UI thread and rethrows its failure.</summary>
     Friend Sub RunSta(body As Action)
