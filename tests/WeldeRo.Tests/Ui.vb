@@ -65,11 +65,11 @@ Friend Module Ui
 
     ''' <summary>Fresh machine state; runs the body on the UI thread and rethrows its failure.</summary>
     Friend Sub RunSta(body As Action)
-        ResetMachine()
         Dim failure As ExceptionDispatchInfo = Nothing
         Dim finished As New ManualResetEventSlim()
         UiLoop().BeginInvoke(New Action(Sub()
                                             Try
+                                                ResetMachine()
                                                 body()
                                             Catch ex As Exception
                                                 failure = ExceptionDispatchInfo.Capture(ex)
