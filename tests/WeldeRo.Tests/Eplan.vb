@@ -62,10 +62,7 @@ Friend Module Eplan
     Friend Sub CloseStatusWindow()
         Dim until = DateTime.UtcNow.AddSeconds(10)
         Do
-            Dim status As Forms.AutoClosingMessageBox
-            SyncLock Application.OpenForms
-                status = Application.OpenForms.OfType(Of Forms.AutoClosingMessageBox)().FirstOrDefault()
-            End SyncLock
+            Dim status = OpenFormsNow().OfType(Of Forms.AutoClosingMessageBox)().FirstOrDefault()
             If status IsNot Nothing AndAlso status.IsHandleCreated Then
                 ' The status window's own loop runs this once the window is shown.
                 Dim statusThread As Thread = Nothing

@@ -120,6 +120,16 @@ Friend Module Ui
         Loop While DateTime.UtcNow < until
     End Sub
 
+    ''' <summary>
+    ''' The open forms of every thread, read under the lock Mono takes while the status window's
+    ''' thread adds or removes its form.
+    ''' </summary>
+    Friend Function OpenFormsNow() As List(Of Form)
+        SyncLock Application.OpenForms
+            Return Application.OpenForms.Cast(Of Form)().ToList()
+        End SyncLock
+    End Function
+
     Friend Function Find(Of T As Control)(root As Control, name As String) As T
         Return DirectCast(root.Controls.Find(name, True).Single(), T)
     End Function
@@ -149,18 +159,13 @@ Friend Module Ui
 
         Public Sub New(answer As Func(Of Form, DialogResult))
             _answer = answer
-            _known.UnionWith(Application.OpenForms.Cast(Of Form)())
+            _known.UnionWith(OpenFormsNow())
             AddHandler _timer.Tick, AddressOf Tick
             _timer.Start()
         End Sub
 
         Private Sub Tick(sender As Object, e As EventArgs)
-            Dim forms As List(Of Form)
-            ' The status window's thread adds and removes its form meanwhile; Mono locks the collection for that.
-            SyncLock Application.OpenForms
-                forms = Application.OpenForms.Cast(Of Form)().ToList()
-            End SyncLock
-            For Each form In forms
+            For Each form In OpenFormsNow()
                 If _known.Contains(form) OrElse form.IsDisposed OrElse Not form.Visible OrElse form.InvokeRequired Then Continue For
                 _known.Add(form)
                 Seen.Add(Describe(form))
