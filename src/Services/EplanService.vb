@@ -72,9 +72,9 @@ Public Class EplanService
             ' what refreshes licenseMgrEnabled from the form.
             Dim cmdArguments = BuildCommandArgumentsInternal(form, mode)
             ' Masks the password before anything reaches the temp log. For example,
-            ' /Password:"abc" is logged as /Password:"***". The pattern only matches the exact
-            ' /Password:"..." form built further down.
-            Dim loggedArguments = Text.RegularExpressions.Regex.Replace(cmdArguments, "/Password:""[^""]*""", "/Password:""***""")
+            ' /Password:"a\"bc" is logged as /Password:"***". The pattern only matches the exact
+            ' /Password:"..." form built further down, skipping its backslash-escaped quotes.
+            Dim loggedArguments = Text.RegularExpressions.Regex.Replace(cmdArguments, "/Password:""(?:\\.|[^""\\])*""", "/Password:""***""")
             ' Written before the launch, so a failure can be traced back to the exact command
             ' used.
             File.WriteAllText(errorLog, $"{Date.Now:o}{Environment.NewLine}{selectedEplanPath}{Environment.NewLine}{loggedArguments}")
@@ -418,8 +418,10 @@ Public Class EplanService
         If Not cbxPwChecked.HasValue OrElse cbxPwChecked.Value Then
             If Not String.IsNullOrEmpty(textBoxPassword?.Text) AndAlso cbxPwChecked.HasValue Then
                 ' Keep this exact /Password:"..." shape, since the log mask in LaunchEplanMode
-                ' matches only this form.
-                commandArgs &= $" /Password:""{textBoxPassword.Text}"""
+                ' matches only this form. Quotes inside are escaped as \" and the backslashes
+                ' before them (or before the closing quote) doubled, so the argument stays whole.
+                Dim escapedPassword = Text.RegularExpressions.Regex.Replace(Text.RegularExpressions.Regex.Replace(textBoxPassword.Text, "(\\*)""", "$1$1\"""), "(\\+)$", "$1$1")
+                commandArgs &= $" /Password:""{escapedPassword}"""
             End If
         End If
 

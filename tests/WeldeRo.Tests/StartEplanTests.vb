@@ -49,17 +49,17 @@ Public Class StartEplanTests
                        SelectVersion(form, exe)
                        form.RDB_UseLastOpenedProjects_None.Checked = True
                        form.CBX_Password.Checked = True
-                       form.TXT_Password.Text = "pw123"
+                       form.TXT_Password.Text = "pw""1 23"
                        Dim before = DateTime.Now
                        form.BTN_StartRecent.PerformClick()
                        Dim arguments = Args(WaitForStarts(exe))
                        Assert.Contains("/UseLastOpenedProjects:1", arguments)
-                       Assert.Contains("/Password:pw123", arguments)
+                       Assert.Contains("/Password:pw""1 23", arguments)
                        Dim launchLog = New DirectoryInfo(Path.GetTempPath()).GetFiles("ZenviNor_StartupLaunch_*.log").OrderBy(Function(file) file.LastWriteTime).Last()
                        Dim logged = File.ReadAllText(launchLog.FullName)
                        Assert.Contains(exe, logged)
                        Assert.Contains("/Password:""***""", logged)
-                       Assert.DoesNotContain("pw123", logged)
+                       Assert.DoesNotContain("1 23", logged)
                    End Using
                End Sub)
     End Sub
