@@ -27,9 +27,9 @@ Namespace Data
                                            currentIndex As Integer,
                                            configPath As String,
                                            Optional secret As SecureString = Nothing)
-            Dim settings = New With {
+            Dim settings = New ConfigurationSettings With {
                 .CurrentIndex = currentIndex,
-                .Configurations = configs
+                .Configurations = configs.Select(AddressOf ConvertToDto).ToList()
             }
 
             Using ms As New MemoryStream()
@@ -65,9 +65,9 @@ Namespace Data
             End If
 
             Using ms = EncryptedHelper.LoadFromFileToStream(configPath, secret)
-                ' The root is read as AppConfigDto and returned as Object, so callers cast the
-                ' result.
-                Dim serializer = New XmlSerializer(GetType(AppConfigDto))
+                ' The root is read as the ConfigurationSettings that SaveConfiguration writes and
+                ' returned as Object, so callers cast the result.
+                Dim serializer = New XmlSerializer(GetType(ConfigurationSettings))
                 Dim obj = serializer.Deserialize(ms)
                 Return obj
             End Using
@@ -210,6 +210,14 @@ Namespace Data
 
         End Class
 
+    End Class
+
+    ''' <summary>
+    ''' The configuration file's root: the active index and the configurations as DTOs.
+    ''' </summary>
+    Public Class ConfigurationSettings
+        Public Property CurrentIndex As Integer
+        Public Property Configurations As List(Of AppConfigDto)
     End Class
 
 End Namespace

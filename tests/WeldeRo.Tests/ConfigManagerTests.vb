@@ -12,17 +12,18 @@ Public Class ConfigManagerTests
     End Function
 
     <Fact>
-    Public Sub LoadConfigurationReadsPlainAndEncryptedFilesAndRefusesAWrongSecret()
-        Dim xml = "<?xml version=""1.0""?><AppConfigDto><Name>Line 3</Name><DelaySeconds>7</DelaySeconds></AppConfigDto>"
+    Public Sub SavedConfigurationsLoadBackPlainAndEncryptedAndAWrongSecretIsRefused()
+        Dim configs As New List(Of AppConfig) From {New AppConfig With {.Name = "Line 1"}, New AppConfig With {.Name = "Line 3", .DelaySeconds = 7}}
         Dim plainPath = Path.GetTempFileName()
         Dim encryptedPath = Path.GetTempFileName()
-        File.WriteAllText(plainPath, xml)
-        File.WriteAllBytes(encryptedPath, ConfigManager.EncryptedHelper.EncryptData(xml, Secret("s3cret")))
+        ConfigManager.SaveConfiguration(configs, 1, plainPath)
+        ConfigManager.SaveConfiguration(configs, 1, encryptedPath, Secret("s3cret"))
 
-        Assert.Equal("Line 3", DirectCast(ConfigManager.LoadConfiguration(plainPath), AppConfigDto).Name)
+        Dim plain = DirectCast(ConfigManager.LoadConfiguration(plainPath), ConfigurationSettings)
+        Assert.Equal({"1", "Line 1", "Line 3"}, {plain.CurrentIndex.ToString()}.Concat(plain.Configurations.Select(Function(config) config.Name)))
         Assert.DoesNotContain("Line 3", File.ReadAllText(encryptedPath))
-        Dim decrypted = DirectCast(ConfigManager.LoadConfiguration(encryptedPath, Secret("s3cret")), AppConfigDto)
-        Assert.Equal(7, decrypted.DelaySeconds)
+        Dim decrypted = DirectCast(ConfigManager.LoadConfiguration(encryptedPath, Secret("s3cret")), ConfigurationSettings)
+        Assert.Equal(7, ConfigManager.ConvertToConfig(decrypted.Configurations(1)).DelaySeconds)
         Assert.ThrowsAny(Of Exception)(Function() ConfigManager.LoadConfiguration(encryptedPath, Secret("other")))
     End Sub
 
