@@ -165,10 +165,11 @@ Partial Public Class MainForm
 
         Dim page = _pages(0)
         Dim available As Integer = page.ClientSize.Height
-        ' DisplayRectangle.Top adds the scroll offset. For example, with the project box at 40, a
-        ' minimum of 200, a bottom box 100 high and 500 available, the bottom box goes to max(246,
-        ' 392) = 392 and the project list gets max(200, 346) = 346.
-        GBX_UseLastOpenedProjects.Top = page.DisplayRectangle.Top + Math.Max(GBX_Projects.Top + MinimumProjectListHeight + 6, available - GBX_UseLastOpenedProjects.Height - 8)
+        ' GBX_Projects.Top already holds the scroll offset; DisplayRectangle.Top adds it to the
+        ' bottom-edge position. For example, unscrolled, with the project box at 40, a minimum of
+        ' 200, a bottom box 100 high and 500 available, the bottom box goes to max(246, 392) = 392
+        ' and the project list gets max(200, 346) = 346.
+        GBX_UseLastOpenedProjects.Top = Math.Max(GBX_Projects.Top + MinimumProjectListHeight + 6, page.DisplayRectangle.Top + available - GBX_UseLastOpenedProjects.Height - 8)
         GBX_Projects.Height = Math.Max(MinimumProjectListHeight, GBX_UseLastOpenedProjects.Top - 6 - GBX_Projects.Top)
     End Sub
 

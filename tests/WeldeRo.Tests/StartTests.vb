@@ -18,6 +18,16 @@ Public Class StartTests
                        Assert.Equal({False, True}, {form.CBX_VERSION1.Visible, form.BTN_SearchEplanVersions.Visible})
                        PressKey(form, Keys.Control Or Keys.Tab)
                        Assert.Equal({True, False}, {form.CBX_VERSION1.Visible, form.BTN_SearchEplanVersions.Visible})
+                       ' Below its minimum height the start page scrolls; scrolled down, a resize
+                       ' keeps the bottom box below the project list.
+                       form.MinimumSize = Drawing.Size.Empty
+                       form.Height = 700
+                       Dim startPage = DirectCast(form.GBX_Projects.Parent, ScrollableControl)
+                       startPage.AutoScrollPosition = New Drawing.Point(0, 100)
+                       form.Height -= 10
+                       Pump()
+                       Assert.NotEqual(0, startPage.AutoScrollPosition.Y)
+                       Assert.Equal(6, form.GBX_UseLastOpenedProjects.Top - form.GBX_Projects.Bottom)
                    End Using
                End Sub)
     End Sub
