@@ -227,6 +227,8 @@ Namespace Services
                         ' surrounding spaces. Any other text throws, the catch below ends the
                         ' loop, and the remaining checkboxes keep their current state.
                         Dim checkboxValue = Boolean.Parse(checkboxNode.InnerText)
+                        ' A checkbox saved without a name cannot be looked up (Find throws on "").
+                        If controlName.Length = 0 Then Continue For
 
                         ' Use FindControl to find the checkbox control
                         Dim checkBoxControl = CType(form.Controls.Find(controlName, True).FirstOrDefault(), CheckBox)
@@ -257,6 +259,8 @@ Namespace Services
                         If controlName.StartsWith("TXT_Project") AndAlso Regex.IsMatch(controlName, "TXT_Project\d+$") Then
                             Continue For
                         End If
+                        ' A textbox saved without a name cannot be looked up (Find throws on "").
+                        If controlName.Length = 0 Then Continue For
 
                         ' Use FindControl to find the textbox control
                         Dim textBoxControl = CType(form.Controls.Find(controlName, True).FirstOrDefault(), TextBox)
