@@ -580,6 +580,7 @@ Partial Public Class MainForm
             Try
                 Dim projectInfoForm As New Project_Info(projectPath)
                 projectInfoForm.ShowDialog()
+                projectInfoForm.Dispose()
             Catch ex As Exception
                 MessageBox.Show($"Error opening project info: {ex.Message}", "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try

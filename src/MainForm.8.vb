@@ -228,8 +228,10 @@ Partial Public Class MainForm
                                 debugInfo.AppendLine($"    ✗ File not found")
                             End If
                         End If
+                        versionRegKey.Close()
                     End If
                 Next
+                baseKey.Close()
             Else
                 debugInfo.AppendLine("HKLM\SOFTWARE\EPLAN not found")
             End If
@@ -256,9 +258,11 @@ Partial Public Class MainForm
                                     debugInfo.AppendLine($"    ✓ FOUND: {wowVersionKey}")
                                 End If
                             End If
+                            wowVersionRegKey.Close()
                         End If
                     End If
                 Next
+                baseKey.Close()
             Else
                 debugInfo.AppendLine("WOW6432Node\EPLAN not found")
             End If

@@ -273,6 +273,7 @@ Partial Public Class AutoClosingMessageBox
         autoClosingBox.closeTimer.Start()
         autoClosingBox.eplanCheckTimer.Start()
         autoClosingBox.ShowDialog()
+        autoClosingBox.Dispose()
     End Sub
 End Class
 End Namespace
