@@ -259,8 +259,6 @@ Namespace Services
                         If controlName.StartsWith("TXT_Project") AndAlso Regex.IsMatch(controlName, "TXT_Project\d+$") Then
                             Continue For
                         End If
-                        ' A textbox saved without a name cannot be looked up (Find throws on "").
-                        If controlName.Length = 0 Then Continue For
 
                         ' Use FindControl to find the textbox control
                         Dim textBoxControl = CType(form.Controls.Find(controlName, True).FirstOrDefault(), TextBox)

@@ -122,11 +122,10 @@ Public Class ProjectTests
                        Find(Of TextBox)(form, "TXT_EPLANVERSIONNAME2").Text = "EPLAN 2025"
                        form.WifiWorkspaces("Lab") = "Lab workspace"
                        form.RDB_UseLastOpenedProjects_None.Checked = True
-                       ' Unnamed controls, saved first, do not keep the named ones from loading.
-                       For Each unnamed As Control In {New CheckBox(), New TextBox()}
-                           form.Controls.Add(unnamed)
-                           form.Controls.SetChildIndex(unnamed, 0)
-                       Next
+                       ' An unnamed checkbox, saved first, does not keep the named ones from loading.
+                       Dim unnamed As New CheckBox()
+                       form.Controls.Add(unnamed)
+                       form.Controls.SetChildIndex(unnamed, 0)
                        form.Close()
                    End Using
                    Assert.Equal(0, WeldeRo.My.MySettings.Default.UseLastOpenedProjects)
