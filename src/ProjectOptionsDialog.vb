@@ -6,25 +6,6 @@ Imports System.Diagnostics.CodeAnalysis
 Imports WeldeRo.Services
 Imports Microsoft.Win32
 
-Partial Public Class MainForm
-    Inherits Form
-
-    ''' <summary>
-    ''' Depth-first pre-order: each control is yielded before its own descendants, with one nested
-    ''' iterator per level of depth.
-    ''' </summary>
-    Private Iterator Function GetAllChildControls(parent As Control) As IEnumerable(Of Control)
-        For Each item As Control In parent.Controls
-            Yield item
-
-            For Each child As Control In GetAllChildControls(item)
-                Yield child
-            Next
-        Next
-    End Function
-
-End Class
-
 Public Class ProjectOptionsDialog
     Inherits Form
 
