@@ -165,7 +165,7 @@ Partial Class MainForm
         TabPage1.Controls.Add(GBX_Projects)
         TabPage1.Location = New Point(4, 23)
         TabPage1.Name = "TabPage1"
-        TabPage1.Padding = New Padding(InitialProjectRowCount)
+        TabPage1.Padding = New Padding(10)
         TabPage1.Size = New Size(1737, 909)
         TabPage1.TabIndex = 0
         TabPage1.Text = "Startup Options"
@@ -177,7 +177,7 @@ Partial Class MainForm
         GBX_UseLastOpenedProjects.Controls.Add(RDB_UseLastOpenedProjects_None)
         GBX_UseLastOpenedProjects.Controls.Add(RDB_UseLastOpenedProjects_MostRecent)
         GBX_UseLastOpenedProjects.Controls.Add(RDB_UseLastOpenedProjects_Selected)
-        GBX_UseLastOpenedProjects.Location = New Point(InitialProjectRowCount, 778)
+        GBX_UseLastOpenedProjects.Location = New Point(10, 778)
         GBX_UseLastOpenedProjects.Name = "GBX_UseLastOpenedProjects"
         GBX_UseLastOpenedProjects.Size = New Size(1714, 60)
         GBX_UseLastOpenedProjects.TabIndex = 4
@@ -305,7 +305,7 @@ Partial Class MainForm
         GBX_StartupOptions.Controls.Add(CBX_Language)
         GBX_StartupOptions.Controls.Add(Panel1)
         GBX_StartupOptions.Controls.Add(Panel2)
-        GBX_StartupOptions.Location = New Point(342, InitialProjectRowCount)
+        GBX_StartupOptions.Location = New Point(342, 10)
         GBX_StartupOptions.Name = "GBX_StartupOptions"
         GBX_StartupOptions.Size = New Size(1382, 320)
         GBX_StartupOptions.TabIndex = 2
@@ -742,7 +742,7 @@ Partial Class MainForm
         GBX_Configuration.Controls.Add(CBB_Station)
         GBX_Configuration.Controls.Add(CBX_Company)
         GBX_Configuration.Controls.Add(CBB_Company)
-        GBX_Configuration.Location = New Point(176, InitialProjectRowCount)
+        GBX_Configuration.Location = New Point(176, 10)
         GBX_Configuration.Name = "GBX_Configuration"
         GBX_Configuration.Size = New Size(160, 320)
         GBX_Configuration.TabIndex = 1
@@ -818,7 +818,7 @@ Partial Class MainForm
         CBX_Company.Location = New Point(13, 25)
         CBX_Company.Name = "CBX_Company"
         CBX_Company.Size = New Size(75, 18)
-        CBX_Company.TabIndex = InitialProjectRowCount
+        CBX_Company.TabIndex = 10
         CBX_Company.Text = "Company"
         ToolTip_Main.SetToolTip(CBX_Company, "Enable company selection")
         CBX_Company.UseVisualStyleBackColor = True
@@ -846,7 +846,7 @@ Partial Class MainForm
         GBX_EplanVersion.Controls.Add(CBX_VERSION3)
         GBX_EplanVersion.Controls.Add(CBX_VERSION2)
         GBX_EplanVersion.Controls.Add(CBX_VERSION1)
-        GBX_EplanVersion.Location = New Point(InitialProjectRowCount, InitialProjectRowCount)
+        GBX_EplanVersion.Location = New Point(10, 10)
         GBX_EplanVersion.Name = "GBX_EplanVersion"
         GBX_EplanVersion.Size = New Size(160, 320)
         GBX_EplanVersion.TabIndex = 0
@@ -957,7 +957,7 @@ Partial Class MainForm
         ' 
         GBX_Projects.Anchor = AnchorStyles.Top Or AnchorStyles.Left Or AnchorStyles.Right
         GBX_Projects.Controls.Add(BTN_Refresh)
-        GBX_Projects.Location = New Point(InitialProjectRowCount, 340)
+        GBX_Projects.Location = New Point(10, 340)
         GBX_Projects.Name = "GBX_Projects"
         GBX_Projects.Size = New Size(1714, 432)
         GBX_Projects.TabIndex = 3
@@ -1361,7 +1361,7 @@ Partial Class MainForm
         ' 
         ' LinkLabel1
         ' 
-        LinkLabel1.Anchor = CType(InitialProjectRowCount, AnchorStyles)
+        LinkLabel1.Anchor = AnchorStyles.Bottom Or AnchorStyles.Right
         LinkLabel1.AutoSize = True
         LinkLabel1.Font = New Font("Consolas", 11.25F, FontStyle.Regular, GraphicsUnit.Point, CByte(0))
         LinkLabel1.Location = New Point(1714, 23)
@@ -1375,7 +1375,7 @@ Partial Class MainForm
         ' 
         ToolTip_Main.AutoPopDelay = 10000
         ToolTip_Main.InitialDelay = 100
-        ToolTip_Main.ReshowDelay = MinimumProjectListHeight
+        ToolTip_Main.ReshowDelay = 200
         ' 
         ' TXT_LiveCommand
         ' 

@@ -205,7 +205,7 @@ Partial Public Class MainForm
 
         ' Rows from 7 up are found by control name; a row missing either its text box or its
         ' check box is skipped silently.
-        For i As Integer = 7 To InitialProjectRowCount
+        For i As Integer = 7 To 10
             Dim versionTextBox = TryCast(Me.Controls.Find("TXT_EPLANVERSIONNAME" & i.ToString(), True).FirstOrDefault(), TextBox)
             Dim versionCheckBox = TryCast(Me.Controls.Find("CBX_VERSION" & i.ToString(), True).FirstOrDefault(), CheckBox)
 
@@ -666,7 +666,7 @@ Partial Public Class MainForm
     Private Sub AutoSelectEplanVersionsForAllProjects()
         Dim hasCheckedVersion As Boolean = False
 
-        For i As Integer = 1 To InitialProjectRowCount
+        For i As Integer = 1 To 10
             Dim versionCheckbox = TryCast(Me.Controls.Find($"CBX_VERSION{i}", True).FirstOrDefault(), CheckBox)
             If versionCheckbox IsNot Nothing AndAlso versionCheckbox.Checked Then
                 hasCheckedVersion = True

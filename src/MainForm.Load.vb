@@ -84,7 +84,7 @@ Partial Public Class MainForm
                 EplanRows.Add(eplanRow)
             End If
             i += 1
-        Loop While i <= InitialProjectRowCount ' Adjust the upper bound based on how many rows exist in the UI
+        Loop While i <= 10 ' Adjust the upper bound based on how many rows exist in the UI
 
         ' Load settings after controls are created
         ConfigurationService.LoadAllSettingsFromXml(Me)
@@ -156,7 +156,7 @@ Partial Public Class MainForm
         toolTip.ToolTipIcon = ToolTipIcon.Info
         toolTip.AutoPopDelay = 5000
         toolTip.InitialDelay = 500
-        toolTip.ReshowDelay = MinimumProjectListHeight
+        toolTip.ReshowDelay = 200
 
         toolTip.SetToolTip(BTN_Start, "Click to start the process and execute the selected projects.")
         toolTip.SetToolTip(CBX_Quiet, "No dialogs are displayed while a command is being executed.")
@@ -267,7 +267,7 @@ Partial Public Class MainForm
         Next
 
         ' Gate the version check boxes the same way
-        For i As Integer = 1 To InitialProjectRowCount
+        For i As Integer = 1 To 10
             Dim box = TryCast(Me.Controls.Find($"CBX_VERSION{i}", True).FirstOrDefault(), CheckBox)
             If box IsNot Nothing Then
                 ' The check boxes are numbered from 1, so i <= max here admits the same first max
@@ -300,8 +300,7 @@ Partial Public Class MainForm
         ' created up to the licensed project limit.
         m_AddProjectRowsButton = ZenvinorUiTheme.CreateButton("Add project rows...", False)
         AddHandler m_AddProjectRowsButton.Click, AddressOf AddProjectRowBatch
-        ' The 5 here must stay in step with the batch size in AddProjectRowBatch.
-        _themeToolTip.SetToolTip(m_AddProjectRowsButton, "Add up to " & (5).ToString() & " more project rows; this does not change the licensed project limit")
+        _themeToolTip.SetToolTip(m_AddProjectRowsButton, "Add up to " & ProjectRowBatchSize.ToString() & " more project rows; this does not change the licensed project limit")
         ProjectPanel.Controls.Add(m_AddProjectRowsButton)
         UpdateProjectRowsFooter()
     End Sub
@@ -323,22 +322,22 @@ Partial Public Class MainForm
     Private Sub AddProjectRowBatch(sender As Object, e As EventArgs)
         ' Adds at most 5 rows and never passes MaxProjects. For example, MaxProjects = 12 and 10
         ' existing rows adds 2.
-        EnsureProjectRowCount(ProjectRows.Count + Math.Min(5, Math.Max(0, _license.MaxProjects - ProjectRows.Count)))
+        EnsureProjectRowCount(ProjectRows.Count + Math.Min(ProjectRowBatchSize, Math.Max(0, _license.MaxProjects - ProjectRows.Count)))
     End Sub
 
     Private Sub CreateProjectRow()
         ' Create a new project row and add controls to the scrollable panel
         Dim rowIndex As Integer = ProjectRows.Count
         Dim displayIndex As Integer = rowIndex + 1
-        ' Rows are 35 px apart below an offset of InitialProjectRowCount. The footer button and
+        ' Rows are 35 px apart below an offset of 10 px. The footer button and
         ' the scroll height use the same formula, so change them together.
-        Dim buttonTop As Integer = InitialProjectRowCount + rowIndex * 35
+        Dim buttonTop As Integer = 10 + rowIndex * 35
 
         ' Create the index label
         Dim indexLabel As New Label() With {
     .Text = displayIndex.ToString("00"),
     .Width = 30,
-    .Left = InitialProjectRowCount,
+    .Left = 10,
     .TextAlign = ContentAlignment.MiddleRight
 }
 
@@ -407,7 +406,7 @@ Partial Public Class MainForm
 
         ' UpdateProjectRowsFooter replaces this height once the add-rows button exists.
         ProjectPanel.AutoScrollMinSize = New Size(0,
-            InitialProjectRowCount + ProjectRows.Count * 35 + 20) ' Content height
+            10 + ProjectRows.Count * 35 + 20) ' Content height
     End Sub
 
     Private Sub UpdateProjectRowsFooter()
@@ -420,8 +419,8 @@ Partial Public Class MainForm
         Dim projectCeiling As Integer = Math.Max(0, _license.MaxProjects)
         m_AddProjectRowsButton.Enabled = ProjectRows.Count < projectCeiling
         ' The button sits 8 px below the last row. For example, 3 rows place it at
-        ' InitialProjectRowCount + 105 + 8.
-        m_AddProjectRowsButton.Top = InitialProjectRowCount + ProjectRows.Count * 35 + 8
+        ' 10 + 105 + 8.
+        m_AddProjectRowsButton.Top = 10 + ProjectRows.Count * 35 + 8
         m_AddProjectRowsButton.Left = 45
         ProjectPanel.AutoScrollMinSize = New Size(0, m_AddProjectRowsButton.Bottom + 20)
     End Sub

@@ -101,7 +101,7 @@ Partial Public Class MainForm
         _themeToolTip.SetToolTip(_pageButtons(0), "EPLAN version, configuration, startup options and projects (Ctrl+1)")
         _themeToolTip.SetToolTip(_pageButtons(1), "EPLAN installations: path of EPLAN.exe and version name (Ctrl+2)")
 
-        Dim commandPanel As New Panel With {.Dock = DockStyle.Bottom, .Height = 86, .Padding = New Padding(18, 0, 18, InitialProjectRowCount), .BackColor = ZenvinorUiTheme.WindowBackColor}
+        Dim commandPanel As New Panel With {.Dock = DockStyle.Bottom, .Height = 86, .Padding = New Padding(18, 0, 18, 10), .BackColor = ZenvinorUiTheme.WindowBackColor}
         TXT_LiveCommand.Anchor = AnchorStyles.Top Or AnchorStyles.Left
         TXT_LiveCommand.Dock = DockStyle.Fill
         TXT_LiveCommand.ScrollBars = ScrollBars.Vertical
@@ -112,7 +112,7 @@ Partial Public Class MainForm
         ' Hint for the currently built EPLAN command line parameters.
         _themeToolTip.SetToolTip(TXT_LiveCommand, "The EPLAN command line arguments of the current choices")
 
-        Dim pageButtonsPanel As New FlowLayoutPanel With {.Dock = DockStyle.Top, .Height = 44, .FlowDirection = FlowDirection.RightToLeft, .WrapContents = False, .Padding = New Padding(0, InitialProjectRowCount, 18, 0), .BackColor = Color.Transparent}
+        Dim pageButtonsPanel As New FlowLayoutPanel With {.Dock = DockStyle.Top, .Height = 44, .FlowDirection = FlowDirection.RightToLeft, .WrapContents = False, .Padding = New Padding(0, 10, 18, 0), .BackColor = Color.Transparent}
         ' The panel flows right to left, so adding the buttons in reverse leaves them in page
         ' order from left to right.
         For pageIndex As Integer = _pageButtons.Count - 1 To 0 Step -1
@@ -287,9 +287,9 @@ Partial Public Class MainForm
             ' The background fill hides the border line behind the title and the note.
             e.Graphics.FillRectangle(background, 6, 0, captionSize.Width + 8 + noteWidth, captionSize.Height)
         End Using
-        TextRenderer.DrawText(e.Graphics, caption, groupBox.Font, New Point(InitialProjectRowCount, 0), ZenvinorUiTheme.AccentHoverColor)
+        TextRenderer.DrawText(e.Graphics, caption, groupBox.Font, New Point(10, 0), ZenvinorUiTheme.AccentHoverColor)
         If noteWidth > 0 Then
-            TextRenderer.DrawText(e.Graphics, note, _noteFont, New Point(InitialProjectRowCount + captionSize.Width + 4, 0), ZenvinorUiTheme.WarningColor)
+            TextRenderer.DrawText(e.Graphics, note, _noteFont, New Point(10 + captionSize.Width + 4, 0), ZenvinorUiTheme.WarningColor)
         End If
     End Sub
 

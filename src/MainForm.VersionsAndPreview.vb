@@ -12,14 +12,14 @@ Partial Public Class MainForm
 
 #Region "Auto-Select EPLAN based on Project Version"
     ''' <summary>
-    ''' Checks the first slot (1 to InitialProjectRowCount) whose checkbox text, up to its first
+    ''' Checks the first slot (1 to 10) whose checkbox text, up to its first
     ''' dot, equals the project version up to its first dot. For example, project "2024.0.1" matches
     ''' slot text "2024.0.0". Nothing changes if the project version is blank or no slot matches.
     ''' </summary>
     Private Sub AutoSelectEplanVersionForProject(projectVersion As String)
         ' Only auto-select if no EPLAN version is currently checked
         Dim anyVersionChecked As Boolean = False
-        For i As Integer = 1 To InitialProjectRowCount
+        For i As Integer = 1 To 10
             Dim eplanCheck = DirectCast(Controls.Find($"CBX_VERSION{i}", True).FirstOrDefault(), CheckBox)
             If eplanCheck IsNot Nothing AndAlso eplanCheck.Checked Then
                 anyVersionChecked = True
@@ -40,7 +40,7 @@ Partial Public Class MainForm
         Dim found As Boolean = False
         Dim foundIndex As Integer = -1
 
-        For i As Integer = 1 To InitialProjectRowCount
+        For i As Integer = 1 To 10
             Dim eplanCheck = DirectCast(Controls.Find($"CBX_VERSION{i}", True).FirstOrDefault(), CheckBox)
             If eplanCheck IsNot Nothing AndAlso Not String.IsNullOrWhiteSpace(eplanCheck.Text) Then
                 ' Extract main version from EPLAN version (e.g., "2024.0.0" → "2024")
@@ -503,7 +503,7 @@ Partial Public Class MainForm
 
         ' Collect existing version names from all slots (TXT_EPLANVERSIONNAME)
         Dim existingVersionNames As New List(Of String)
-        For i As Integer = 1 To InitialProjectRowCount
+        For i As Integer = 1 To 10
             Dim ctrl = Controls.Find($"TXT_EPLANVERSIONNAME{i}", True).FirstOrDefault()
             If ctrl IsNot Nothing AndAlso TypeOf ctrl Is TextBox Then
                 Dim versionNameText = DirectCast(ctrl, TextBox)
@@ -521,7 +521,7 @@ Partial Public Class MainForm
             End If
 
             ' Fill the first empty slot among slots 1-10
-            For i As Integer = 1 To InitialProjectRowCount
+            For i As Integer = 1 To 10
                 Dim versionCtrl = Controls.Find($"TXT_EPLANVERSION{i}", True).FirstOrDefault()
                 Dim versionNameCtrl = Controls.Find($"TXT_EPLANVERSIONNAME{i}", True).FirstOrDefault()
 
