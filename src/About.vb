@@ -100,7 +100,7 @@ Public Class About
         Catch
         End Try
 
-        Text = If(String.IsNullOrWhiteSpace(Text), "About", "About") & " " & Label1.Text
+        Text = "About " & Label1.Text
         FormBorderStyle = FormBorderStyle.FixedDialog
         MaximizeBox = False
         MinimizeBox = False

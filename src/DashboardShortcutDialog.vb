@@ -30,10 +30,10 @@ Public NotInheritable Class DashboardShortcutDialog
             fields.ColumnStyles.Add(New ColumnStyle(SizeType.Absolute, 150))
             fields.ColumnStyles.Add(New ColumnStyle(SizeType.Percent, 100))
 
-            Dim nameBox As New TextBox With {.Text = defaultName, .Anchor = CType(AnchorStyles.Left Or AnchorStyles.Right, AnchorStyles)}
+            Dim nameBox As New TextBox With {.Text = defaultName, .Anchor = AnchorStyles.Left Or AnchorStyles.Right}
             ' DropDown style allows typing a group name that is not in the list. A new name
             ' creates that folder on save.
-            Dim groupCombo As New ComboBox With {.DropDownStyle = ComboBoxStyle.DropDown, .Anchor = CType(AnchorStyles.Left Or AnchorStyles.Right, AnchorStyles)}
+            Dim groupCombo As New ComboBox With {.DropDownStyle = ComboBoxStyle.DropDown, .Anchor = AnchorStyles.Left Or AnchorStyles.Right}
             groupCombo.Items.Add(MainGroupText)
             ' Only direct subfolders are listed, sorted without regard to case. Hidden folders are
             ' left out.

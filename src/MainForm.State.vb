@@ -6,7 +6,6 @@ Imports System.Text.Json.Serialization
 Imports System.Net.NetworkInformation
 
 Imports WeldeRo.Services
-Imports WeldeRo.Utils
 
 Partial Public Class MainForm
     Inherits Form

@@ -68,8 +68,7 @@ Partial Public Class MainForm
 
         ' The page content is moved into scroll panels.
         Dim contentHost As New Panel With {.Size = TabPage1.ClientSize, .Dock = DockStyle.Fill, .BackColor = ZenvinorUiTheme.WindowBackColor}
-        For Each pageChild As TabPage In {TabPage1, TabPage2}
-            Dim page = pageChild
+        For Each page As TabPage In {TabPage1, TabPage2}
             ' The scroller starts at the page's client size so the moved controls keep their
             ' anchor distances once it is docked to fill.
             Dim scroller As New Panel With {.Size = page.ClientSize, .BackColor = ZenvinorUiTheme.WindowBackColor, .AutoScroll = True, .Visible = False}
@@ -251,7 +250,7 @@ Partial Public Class MainForm
         Dim result As New List(Of T)()
         For Each child As Control In root.Controls
             If TypeOf child Is T Then
-                result.Add(DirectCast(CType(child, T), T))
+                result.Add(DirectCast(child, T))
             End If
             ' A parent is listed before its descendants.
             If child.HasChildren Then result.AddRange(FindControls(Of T)(child))

@@ -4,12 +4,6 @@ Imports WeldeRo.Models
 Partial Public Class MainForm
     Inherits Form
 
-#Region "Constants"
-#End Region
-
-#Region "Fields"
-#End Region
-
 #Region "Auto-Select EPLAN based on Project Version"
     ''' <summary>
     ''' Checks the first slot (1 to 10) whose checkbox text, up to its first
@@ -626,7 +620,7 @@ Partial Public Class MainForm
     Private Sub UpdateLiveCommand()
         ' Change events can still fire while the form is being torn down. Updating then would
         ' touch controls that are being disposed.
-        If Me Is Nothing OrElse Me.Disposing OrElse Me.IsDisposed Then Return
+        If Me.Disposing OrElse Me.IsDisposed Then Return
         Dim txt = TryCast(Controls.Find("TXT_LiveCommand", True).FirstOrDefault(), TextBox)
         Try
             ' The whole form is passed so the service can read the current control state. A null

@@ -704,11 +704,9 @@ Public Class EplanService
 
         Dim statusCheckBox = TryCast(form.Controls.Find(checkboxName, True).FirstOrDefault(), CheckBox)
         If statusCheckBox IsNot Nothing AndAlso statusCheckBox.Checked Then
-            If statusCheckBox?.Checked Then
-                Dim statusComboBox = TryCast(form.Controls.Find(comboboxName, True).FirstOrDefault(), ComboBox)
-                If statusComboBox IsNot Nothing AndAlso statusComboBox.SelectedItem IsNot Nothing Then
-                    Return $"{Environment.NewLine}• {displayName}: {statusComboBox.SelectedItem}"
-                End If
+            Dim statusComboBox = TryCast(form.Controls.Find(comboboxName, True).FirstOrDefault(), ComboBox)
+            If statusComboBox IsNot Nothing AndAlso statusComboBox.SelectedItem IsNot Nothing Then
+                Return $"{Environment.NewLine}• {displayName}: {statusComboBox.SelectedItem}"
             End If
         End If
         Return ""
