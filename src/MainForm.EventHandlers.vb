@@ -394,14 +394,14 @@ Partial Public Class MainForm
     End Function
 
     Private Sub ScanAndPopulateCompanyDropdown()
-        Dim companyPath As String = "C:\Users\Public\EPLAN\Settings\2026\Electric P8\2026.0.3\x64\Cfg\"
+        Dim cfgPath As String = "C:\Users\Public\EPLAN\Settings\2026\Electric P8\2026.0.3\x64\Cfg\"
         Try
-            If Not Directory.Exists(companyPath) Then
+            If Not Directory.Exists(cfgPath) Then
                 CBB_Company.Items.Clear()
                 Return
             End If
 
-            Dim allFiles As String() = Directory.GetFiles(companyPath, "*.XLK", SearchOption.TopDirectoryOnly)
+            Dim allFiles As String() = Directory.GetFiles(cfgPath, "*.XLK", SearchOption.TopDirectoryOnly)
             Dim companyFiles As New List(Of String)
             For Each filePath As String In allFiles
                 Dim fileName As String = Path.GetFileName(filePath)
@@ -456,29 +456,29 @@ Partial Public Class MainForm
     ''' Same file name rules as the company list, applied to STATION.BASIC files.
     ''' </summary>
     Private Sub ScanAndPopulateStationDropdown()
-        Dim companyPath As String = "C:\Users\Public\EPLAN\Settings\2026\Electric P8\2026.0.3\x64\Cfg\"
+        Dim cfgPath As String = "C:\Users\Public\EPLAN\Settings\2026\Electric P8\2026.0.3\x64\Cfg\"
 
         Try
-            If Not Directory.Exists(companyPath) Then
+            If Not Directory.Exists(cfgPath) Then
                 CBB_Station.Items.Clear()
                 Return
             End If
 
-            Dim allFiles As String() = Directory.GetFiles(companyPath, "*.XLK", SearchOption.TopDirectoryOnly)
-            Dim companyFiles As New List(Of String)
+            Dim allFiles As String() = Directory.GetFiles(cfgPath, "*.XLK", SearchOption.TopDirectoryOnly)
+            Dim stationFiles As New List(Of String)
 
             For Each filePath As String In allFiles
                 Dim fileName As String = Path.GetFileName(filePath)
                 If fileName.ToUpperInvariant().StartsWith("STATION.BASIC", StringComparison.OrdinalIgnoreCase) Then
-                    companyFiles.Add(filePath)
+                    stationFiles.Add(filePath)
                 End If
             Next
 
             CBB_Station.Items.Clear()
 
-            Dim companyNames As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
+            Dim stationNames As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
 
-            For Each filePath As String In companyFiles
+            For Each filePath As String In stationFiles
                 Dim fileName As String = Path.GetFileNameWithoutExtension(filePath)
                 Dim parts As String() = fileName.Split(New Char() {"."c}, StringSplitOptions.RemoveEmptyEntries)
 
@@ -491,12 +491,12 @@ Partial Public Class MainForm
                 End If
 
                 If Not String.IsNullOrWhiteSpace(stationName) Then
-                    companyNames.Add(stationName)
+                    stationNames.Add(stationName)
                 End If
             Next
 
-            For Each companyName As String In companyNames.OrderBy(Function(x) x)
-                CBB_Station.Items.Add(companyName)
+            For Each stationName As String In stationNames.OrderBy(Function(x) x)
+                CBB_Station.Items.Add(stationName)
             Next
 
             If CBB_Station.Items.Count > 0 Then
@@ -513,29 +513,29 @@ Partial Public Class MainForm
     ''' Same file name rules as the company list, applied to USER.BASIC files.
     ''' </summary>
     Private Sub ScanAndPopulateUserDropdown()
-        Dim companyPath As String = "C:\Users\Public\EPLAN\Settings\2026\Electric P8\2026.0.3\x64\Cfg\"
+        Dim cfgPath As String = "C:\Users\Public\EPLAN\Settings\2026\Electric P8\2026.0.3\x64\Cfg\"
 
         Try
-            If Not Directory.Exists(companyPath) Then
+            If Not Directory.Exists(cfgPath) Then
                 CBB_User.Items.Clear()
                 Return
             End If
 
-            Dim allFiles As String() = Directory.GetFiles(companyPath, "*.XLK", SearchOption.TopDirectoryOnly)
-            Dim companyFiles As New List(Of String)
+            Dim allFiles As String() = Directory.GetFiles(cfgPath, "*.XLK", SearchOption.TopDirectoryOnly)
+            Dim userFiles As New List(Of String)
 
             For Each filePath As String In allFiles
                 Dim fileName As String = Path.GetFileName(filePath)
                 If fileName.ToUpperInvariant().StartsWith("USER.BASIC", StringComparison.OrdinalIgnoreCase) Then
-                    companyFiles.Add(filePath)
+                    userFiles.Add(filePath)
                 End If
             Next
 
             CBB_User.Items.Clear()
 
-            Dim companyNames As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
+            Dim userNames As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
 
-            For Each filePath As String In companyFiles
+            For Each filePath As String In userFiles
                 Dim fileName As String = Path.GetFileNameWithoutExtension(filePath)
                 Dim parts As String() = fileName.Split(New Char() {"."c}, StringSplitOptions.RemoveEmptyEntries)
 
@@ -548,12 +548,12 @@ Partial Public Class MainForm
                 End If
 
                 If Not String.IsNullOrWhiteSpace(userName) Then
-                    companyNames.Add(userName)
+                    userNames.Add(userName)
                 End If
             Next
 
-            For Each companyName As String In companyNames.OrderBy(Function(x) x)
-                CBB_User.Items.Add(companyName)
+            For Each userName As String In userNames.OrderBy(Function(x) x)
+                CBB_User.Items.Add(userName)
             Next
 
             If CBB_User.Items.Count > 0 Then

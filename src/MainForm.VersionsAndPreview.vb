@@ -430,9 +430,9 @@ Partial Public Class MainForm
 
     Private Sub ShowSearchResultsDialog(foundVersions As Dictionary(Of String, String))
         ' Create a simple dialog to display results
-        Dim MSG = New Form()
-        ZenvinorUiTheme.ApplyDialogBase(MSG, "EPLAN Versions Found", 640, 360)
-        MSG.Icon = Me.Icon
+        Dim resultsDialog = New Form()
+        ZenvinorUiTheme.ApplyDialogBase(resultsDialog, "EPLAN Versions Found", 640, 360)
+        resultsDialog.Icon = Me.Icon
 
         Dim resultsList = New ListBox With {
             .Dock = DockStyle.Fill
@@ -455,18 +455,18 @@ Partial Public Class MainForm
             .Padding = New Padding(20, 16, 20, 8)
         }
         bodyPanel.Controls.Add(resultsList)
-        MSG.Controls.Add(bodyPanel)
+        resultsDialog.Controls.Add(bodyPanel)
 
-        Dim btnOK = ZenvinorUiTheme.CreateButton("Close", True)
+        Dim closeButton = ZenvinorUiTheme.CreateButton("Close", True)
         ' Close is both the accept and the cancel button, so Enter and Esc also close the dialog.
-        AddHandler btnOK.Click, Sub() MSG.DialogResult = DialogResult.OK
-        MSG.Controls.Add(ZenvinorUiTheme.CreateFooter(btnOK))
-        MSG.AcceptButton = btnOK
-        MSG.CancelButton = btnOK
-        MSG.ShowDialog(Me)
+        AddHandler closeButton.Click, Sub() resultsDialog.DialogResult = DialogResult.OK
+        resultsDialog.Controls.Add(ZenvinorUiTheme.CreateFooter(closeButton))
+        resultsDialog.AcceptButton = closeButton
+        resultsDialog.CancelButton = closeButton
+        resultsDialog.ShowDialog(Me)
         ' A form shown with ShowDialog is hidden, not disposed, when it closes, so it is disposed
         ' here.
-        MSG.Dispose()
+        resultsDialog.Dispose()
     End Sub
 
     ''' <summary>
@@ -542,7 +542,7 @@ Partial Public Class MainForm
     ''' <summary>
     ''' "Clear all": blanks all ten path boxes and all ten name boxes, then repaints at once.
     ''' </summary>
-    Private Sub BTN_SearchEplanVersions_Click_1(sender As Object, e As EventArgs) Handles Btn_Clear.Click
+    Private Sub Btn_Clear_Click(sender As Object, e As EventArgs) Handles Btn_Clear.Click
         ' Clear all slots and names
         TXT_EPLANVERSION1.Text = ""
         TXT_EPLANVERSION2.Text = ""

@@ -80,10 +80,10 @@ Public Class EplanService
             File.WriteAllText(errorLog, $"{Date.Now:o}{Environment.NewLine}{selectedEplanPath}{Environment.NewLine}{loggedArguments}")
 
             ' Shift is held during launch only for EPLAN Platform with License Manager enabled.
-            Dim useLiveCleanStartupTrigger = licenseMgrEnabled AndAlso executableName.Equals("EPLAN.exe", StringComparison.OrdinalIgnoreCase)
+            Dim holdShift = licenseMgrEnabled AndAlso executableName.Equals("EPLAN.exe", StringComparison.OrdinalIgnoreCase)
             ' Shift goes down before the process starts and stays down through the 3 s sleep
             ' below. Only EPLAN.exe with License Manager checked gets it.
-            If useLiveCleanStartupTrigger Then keybd_event(VK_SHIFT, 0, KEYEVENTF_KEYDOWN, IntPtr.Zero)
+            If holdShift Then keybd_event(VK_SHIFT, 0, KEYEVENTF_KEYDOWN, IntPtr.Zero)
             Try
                 Dim startInfo = New ProcessStartInfo With {
                     .FileName = selectedEplanPath,
@@ -100,11 +100,11 @@ Public Class EplanService
                 End Using
                 ' Keeps Shift held for 3 s after the process starts, while it is still starting
                 ' up.
-                If useLiveCleanStartupTrigger Then Thread.Sleep(3000)
+                If holdShift Then Thread.Sleep(3000)
             Finally
                 ' This sits in Finally so Shift is released even when Process.Start throws.
                 ' Otherwise the key would stay down for the whole desktop.
-                If useLiveCleanStartupTrigger Then keybd_event(VK_SHIFT, 0, KEYEVENTF_KEYUP, IntPtr.Zero)
+                If holdShift Then keybd_event(VK_SHIFT, 0, KEYEVENTF_KEYUP, IntPtr.Zero)
             End Try
 
             ' The option summary only describes EPLAN.exe; the proD studios show their raw
@@ -355,14 +355,14 @@ Public Class EplanService
         ValidateProjects(projects, False)
         Dim pathsScheme = ResolvePathsScheme(form, projects)
 
-        ' Handle variable selection
-        Dim variableCombobox = TryCast(form.Controls.Find("CBB_Variant", True).FirstOrDefault(), ComboBox)
-        If variableCombobox IsNot Nothing Then
+        ' Handle variant selection
+        Dim variantCombobox = TryCast(form.Controls.Find("CBB_Variant", True).FirstOrDefault(), ComboBox)
+        If variantCombobox IsNot Nothing Then
             ' Surrounding quotes are stripped so a typed "X" is not quoted twice. Quotes inside
             ' the text still make QuoteArgument throw.
-            Dim selectedVariable As String = variableCombobox.Text.Trim().Trim(""""c)
-            If Not String.IsNullOrEmpty(selectedVariable) AndAlso Not selectedVariable.Equals("(Default)") Then
-                commandArgs &= $" /Variant:{QuoteArgument(selectedVariable)}"
+            Dim selectedVariant As String = variantCombobox.Text.Trim().Trim(""""c)
+            If Not String.IsNullOrEmpty(selectedVariant) AndAlso Not selectedVariant.Equals("(Default)") Then
+                commandArgs &= $" /Variant:{QuoteArgument(selectedVariant)}"
             End If
         End If
 
@@ -408,9 +408,9 @@ Public Class EplanService
         If pathsScheme.Length > 0 Then commandArgs &= $" /PathsScheme:{QuoteArgument(pathsScheme)}"
 
         ' Handle password dialog / auto with password
-        Dim checkBoxPasswD = TryCast(form.Controls.Find("CBX_Password", True).FirstOrDefault(), CheckBox)
+        Dim checkBoxPassword = TryCast(form.Controls.Find("CBX_Password", True).FirstOrDefault(), CheckBox)
         Dim textBoxPassword = TryCast(form.Controls.Find("TXT_Password", True).FirstOrDefault(), TextBox)
-        Dim cbxPwChecked As Boolean? = checkBoxPasswD?.Checked
+        Dim cbxPwChecked As Boolean? = checkBoxPassword?.Checked
         ' A missing checkbox leaves cbxPwChecked without a value. The outer test then passes, but
         ' the inner HasValue test fails, so no argument is added. Only a present, checked box with
         ' non-empty text adds the switch. The licence, batch server and web service blocks below
